@@ -10,6 +10,17 @@ Friend Class Camera
     Protected m_CtrlID As Integer
 
     ''' <summary>
+    ''' VideoClip's NAMING_* numbers: camera first (long or short form) or camera last as a
+    ''' numeric suffix.
+    ''' </summary>
+    Public Enum NamingConvention As Integer
+        NUMERIC_LONG = VideoClip.NAMING_CAMERA_FIRST
+        NUMERIC_SUFFIXED_LONG = VideoClip.NAMING_CAMERA_LAST
+        NUMERIC = VideoClip.NAMING_CAMERA_FIRST_SHORT
+        NUMERIC_SUFFIXED = VideoClip.NAMING_CAMERA_LAST_SHORT
+    End Enum
+
+    ''' <summary>
     ''' Name and path start as Nothing. Set both before building paths, since + treats Nothing as
     ''' empty.
     ''' </summary>

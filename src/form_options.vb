@@ -9,6 +9,11 @@ Public Class form_options
     Private ctl_modriff_size() As RadioButton
     Private dirty As Boolean
 
+    Public Sub New(ByVal main_form As main_form)
+        Me.main_form = main_form
+        InitializeComponent()
+    End Sub
+
     Private Sub cmd_ok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd_ok.Click
         ' OK commits through the same path as Apply, then closes.
         Me.cmd_apply_Click(sender, e)

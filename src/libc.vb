@@ -69,7 +69,8 @@ Module libc
 
     ''' <summary>
     ''' escapechars has the same 256-entry layout as rawchars, entry n being Chr(n), with two
-    ''' exceptions: index &amp;H27 holds Chr(&amp;HA6) and index &amp;H5B holds Chr(&amp;H2216).
+    ''' exceptions: index &amp;H27 holds Chr(&amp;HA6) and index &amp;H5B holds ChrW(&amp;H2216), a code Chr rejects on a
+''' single-byte code page.
     ''' Mapping a string through this table changes only those two characters and leaves every other
     ''' code as it was. Keep the count at 256 so indices line up with rawchars.
     ''' </summary>
@@ -82,7 +83,7 @@ Module libc
         Chr(&H38), Chr(&H39), Chr(&H3A), Chr(&H3B), Chr(&H3C), Chr(&H3D), Chr(&H3E), Chr(&H3F), Chr(&H40), Chr(&H41), _
         Chr(&H42), Chr(&H43), Chr(&H44), Chr(&H45), Chr(&H46), Chr(&H47), Chr(&H48), Chr(&H49), Chr(&H4A), Chr(&H4B), _
         Chr(&H4C), Chr(&H4D), Chr(&H4E), Chr(&H4F), Chr(&H50), Chr(&H51), Chr(&H52), Chr(&H53), Chr(&H54), Chr(&H55), _
-        Chr(&H56), Chr(&H57), Chr(&H58), Chr(&H59), Chr(&H5A), Chr(&H2216), Chr(&H5C), Chr(&H5D), Chr(&H5E), Chr(&H5F), _
+        Chr(&H56), Chr(&H57), Chr(&H58), Chr(&H59), Chr(&H5A), ChrW(&H2216), Chr(&H5C), Chr(&H5D), Chr(&H5E), Chr(&H5F), _
         Chr(&H60), Chr(&H61), Chr(&H62), Chr(&H63), Chr(&H64), Chr(&H65), Chr(&H66), Chr(&H67), Chr(&H68), Chr(&H69), _
         Chr(&H6A), Chr(&H6B), Chr(&H6C), Chr(&H6D), Chr(&H6E), Chr(&H6F), Chr(&H70), Chr(&H71), Chr(&H72), Chr(&H73), _
         Chr(&H74), Chr(&H75), Chr(&H76), Chr(&H77), Chr(&H78), Chr(&H79), Chr(&H7A), Chr(&H7B), Chr(&H7C), Chr(&H7D), _
@@ -99,29 +100,93 @@ Module libc
         Chr(&HE2), Chr(&HE3), Chr(&HE4), Chr(&HE5), Chr(&HE6), Chr(&HE7), Chr(&HE8), Chr(&HE9), Chr(&HEA), Chr(&HEB), _
         Chr(&HEC), Chr(&HED), Chr(&HEE), Chr(&HEF), Chr(&HF0), Chr(&HF1), Chr(&HF2), Chr(&HF3), Chr(&HF4), Chr(&HF5), _
         Chr(&HF6), Chr(&HF7), Chr(&HF8), Chr(&HF9), Chr(&HFA), Chr(&HFB), Chr(&HFC), Chr(&HFD), Chr(&HFE), Chr(&HFF)}
-    '
-    '  ctrim(str)
-    '
-    '  returns str
-    '
-    '  null-terminates str
-    '
-    Public Sub ctrim(ByRef str As String)
-        ' str is changed in place through ByRef, so the caller's own variable receives the
-        ' shortened text.
-        Dim i As Integer
 
-        ' InStr is 1-based and returns 0 when str has no NUL or is Nothing or empty, and then str
-        ' is left as it was.
-        i = InStr(str, Chr(0))
-        ' A NUL in the first position also leaves str unchanged, so a buffer that holds only NULs
-        ' comes back at full length rather than empty.
-        If (i > 1) Then
-            ' Keeps the i - 1 characters before the first NUL: "abc" & Chr(0) & "xyz" gives i = 4
-            ' and "abc".
-            str = Mid(str, 1, i - 1)
-        End If
 
+    Declare Function time_libc Lib "libc" Alias "time_libc" () As Double
+    Declare Function fopen_libc Lib "libc" Alias "fopen_libc" (ByVal path As String, ByVal mode As String) As Integer
+    Declare Function fclose_libc Lib "libc" Alias "fclose_libc" (ByVal f As Integer) As Integer
+    Declare Function fwrite_libc Lib "libc" Alias "fwrite_libc" (ByVal f As Integer, ByVal buf As String, ByVal n As Integer) As Integer
+    Declare Function fwrite_tm Lib "libc" Alias "fwrite_tm" (ByVal f As Integer, ByVal tm As struct_tm) As Integer
+    Declare Function mktime_libc Lib "libc" Alias "mktime_libc" (ByRef tm As struct_tm) As Integer
+    Declare Function mkgmtime_libc Lib "libc" Alias "mkgmtime_libc" (ByRef tm As struct_tm) As Integer
+    Declare Function localtime_libc Lib "libc" Alias "localtime_libc" (ByVal t As Integer, ByRef tm As struct_tm) As Integer
+    Declare Function gmtime_libc Lib "libc" Alias "gmtime_libc" (ByVal t As Integer, ByRef tm As struct_tm) As Integer
+    Declare Function localtime_offset Lib "libc" Alias "localtime_offset" () As Integer
+    Declare Function ctime_libc Lib "libc" Alias "ctime_libc" (ByVal t As Integer, ByVal s As String, ByVal n As Integer) As Integer
+    Declare Function floor_libc Lib "libc" Alias "floor_libc" (ByVal d As Double) As Integer
+    Declare Function strftime_libc Lib "libc" Alias "strftime_libc" (ByVal dest As String, ByVal n As Integer, ByVal fmt As String, ByRef tm As struct_tm) As Integer
+
+    Declare Auto Function GetSystemDirectory Lib "kernel32.dll" Alias "GetSystemDirectory" (ByVal lpBuffer As String, ByVal uSize As Integer) As Integer
+    Declare Auto Function GetPrivateProfileString Lib "kernel32.dll" Alias "GetPrivateProfileString" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
+    Declare Auto Function WritePrivateProfileString Lib "kernel32.dll" Alias "WritePrivateProfileString" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
+
+    Sub tm_pack(ByRef tm As struct_tm, ByVal sec As Integer, ByVal min As Integer, ByVal hour As Integer, ByVal mday As Integer, ByVal mon As Integer, ByVal year As Integer)
+        tm.tm_sec = sec
+        tm.tm_min = min
+        tm.tm_hour = hour
+        tm.tm_mday = mday
+        ' tm_mon counts from 0 and tm_year counts years since 1900, so a 1-based month 1 becomes
+        ' 0.
+        tm.tm_mon = mon - 1
+        tm.tm_year = year - 1900
+        tm.tm_wday = 0
+        tm.tm_yday = 0
+        ' -1 lets the conversion routine work out daylight saving itself instead of forcing it on
+        ' or off.
+        tm.tm_isdst = -1
     End Sub
+
+    ''' <summary>
+    ''' Cuts at the first null, dropping the buffer padding after native output; a string without a
+    ''' null stays unchanged.
+    ''' </summary>
+    Sub ctrim(ByRef s As String)
+        Dim i As Long
+        i = InStr(s, vbNullChar)
+        If i > 0 Then
+            s = Left(s, i - 1)
+        End If
+    End Sub
+
+    Function ctime_vb(ByVal t As Long) As String
+
+        ' The null-filled buffer gives the native call room to write, and ctrim then drops the
+        ' unused tail.
+        Dim s As String = StrDup(4096, vbNullChar)
+        ctime_libc(t, s, Len(s))
+        ctrim(s)
+        ctime_vb = s
+
+    End Function
+    Function strftime_t(ByVal fmt As String, ByVal t As Double) As String
+
+        Dim s As String = StrDup(4096, vbNullChar)
+        Dim tm As struct_tm
+        ' Breaks the time down as UTC, so the text carries no local offset.
+        gmtime_libc(t, tm)
+        strftime_libc(s, s.Length, fmt, tm)
+        ctrim(s)
+        strftime_t = s
+
+    End Function
+
+    Function GetSysDir() As String
+
+        Dim s As String
+        s = StrDup(4096, vbNullChar)
+        GetSystemDirectory(s, Len(s))
+        ctrim(s)
+        GetSysDir = s
+
+    End Function
+
+    Function GetIni(ByVal section As String, ByVal key As String, ByVal defaultval As String, ByVal ini As String) As String
+        Dim s As String
+        s = StrDup(4096, vbNullChar)
+        ' A missing section or key yields the default; longer values are cut to fit the buffer.
+        GetPrivateProfileString(section, key, defaultval, s, s.Length, ini)
+        ctrim(s)
+        GetIni = s
+    End Function
 
 End Module

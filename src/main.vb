@@ -231,3 +231,14 @@ End Module
     Public tm_yday As Integer
     Public tm_isdst As Integer
 End Structure
+Public Class gdi
+    ''' <summary>
+    ''' The Windows RECT layout: edges in pixels.
+    ''' </summary>
+    <StructLayout(LayoutKind.Sequential)> Public Structure RECT
+        Public Left As Integer
+        Public Top As Integer
+        Public Right As Integer
+        Public Bottom As Integer
+    End Structure
+End Class

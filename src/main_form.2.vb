@@ -418,21 +418,21 @@ Partial Public Class main_form
         lstFiles.View = View.Details
         ' Widths are fractions of the list width and add up to 1.5, so the columns overflow. For
         ' 400 px they are 260, 140, 120 and 80.
-        lstFiles.Columns.Add("Clip Date", listWidth * 0.65, HorizontalAlignment.Left)
-        lstFiles.Columns.Add(sBusID, listWidth * 0.35, HorizontalAlignment.Left)
-        lstFiles.Columns.Add("Duration", listWidth * 0.3, HorizontalAlignment.Left)
-        lstFiles.Columns.Add("Alarms", listWidth * 0.2, HorizontalAlignment.Left)
+        lstFiles.Columns.Add("Clip Date", CInt(listWidth * 0.65), HorizontalAlignment.Left)
+        lstFiles.Columns.Add(sBusID, CInt(listWidth * 0.35), HorizontalAlignment.Left)
+        lstFiles.Columns.Add("Duration", CInt(listWidth * 0.3), HorizontalAlignment.Left)
+        lstFiles.Columns.Add("Alarms", CInt(listWidth * 0.2), HorizontalAlignment.Left)
 
         listWidth = lstConfig.Width
         lstConfig.SmallImageList = imgSensor
-        lstConfig.Columns.Add("Configuration", listWidth, HorizontalAlignment.Left)
+        lstConfig.Columns.Add("Configuration", CInt(listWidth), HorizontalAlignment.Left)
 
         listWidth = lstFiles.Size.Width
         lstSensor.SmallImageList = imgSensor
         ' Sized from lstFiles, not lstSensor.
-        lstSensor.Columns.Add("Sensor", listWidth * 0.3, HorizontalAlignment.Left)
-        lstSensor.Columns.Add("Date", listWidth * 0.6, HorizontalAlignment.Left)
-        lstSensor.Columns.Add(sBusID, listWidth * 0.3, HorizontalAlignment.Left)
+        lstSensor.Columns.Add("Sensor", CInt(listWidth * 0.3), HorizontalAlignment.Left)
+        lstSensor.Columns.Add("Date", CInt(listWidth * 0.6), HorizontalAlignment.Left)
+        lstSensor.Columns.Add(sBusID, CInt(listWidth * 0.3), HorizontalAlignment.Left)
 
         options_load()
 
@@ -457,7 +457,7 @@ Partial Public Class main_form
 
     Private m_bHasBeenActivated As Boolean
 
-    Private Sub main_form_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub main_form_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
         BringToFront()
         ' Activated fires each time the form regains focus. Files are opened only on the first
         ' activation.
@@ -478,7 +478,7 @@ Partial Public Class main_form
         End If
     End Sub
 
-	Private Sub lstFiles_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs)
+	Private Sub lstFiles_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles lstFiles.ColumnClick
 		Dim col As Integer = e.Column
 		' Maps the visible column to the compare_cols column number.
 		Select Case e.Column
@@ -597,7 +597,7 @@ Partial Public Class main_form
                 End Try
                 If prog.Cancelled Then Exit Sub
                 clipIndex += 1
-                prog.g(clipIndex / clipCount, Nothing)
+                prog.setprogress(clipIndex / clipCount, Nothing)
             Next
             If prog.Cancelled Then Exit Sub
         Next
@@ -717,7 +717,7 @@ Partial Public Class main_form
                 CreatePolyLines(clip)
                 CreateMarkers(clip)
                 clipIndex += 1
-                prog.g(clipIndex / clipCount, Nothing)
+                prog.setprogress(clipIndex / clipCount, Nothing)
                 If prog.Cancelled Then Exit Sub
             Next
             busIndex = busIndex + 1

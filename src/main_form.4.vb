@@ -142,7 +142,7 @@ Partial Public Class main_form
     ''' Setting both times to -1 also makes menu_sel_Popup disable clip saving, because sel_t1 =
     ''' sel_t0.
     ''' </summary>
-    Private Sub graph_panel_DblClk(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub graph_panel_DblClk(ByVal sender As Object, ByVal e As System.EventArgs) Handles graph_panel.PanelDblClk
         graph_panel.Capture = False
 
         ' clear selection
@@ -155,7 +155,7 @@ Partial Public Class main_form
     ''' This maps the pointer x back to absolute time, the inverse of the cursor mapping. A
     ''' zero-width clip maps to its start.
     ''' </summary>
-    Private Sub graph_panel_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub graph_panel_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles graph_panel.PanelMouseMove
         Dim x As Integer = e.X
         Dim y As Integer = e.Y
 
@@ -206,7 +206,7 @@ Partial Public Class main_form
     ''' <summary>
     ''' Mouse capture keeps MouseMove and MouseUp arriving while dragging outside the panel.
     ''' </summary>
-    Private Sub graph_panel_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub graph_panel_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles graph_panel.PanelMouseDown
         Dim x As Integer = e.X
         Dim y As Integer = e.Y
 
@@ -243,7 +243,7 @@ Partial Public Class main_form
         End Try
     End Sub
 
-    Private Sub graph_panel_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub graph_panel_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles graph_panel.PanelMouseUp
         Dim x As Integer = e.X
         Dim y As Integer = e.Y
 
@@ -310,12 +310,12 @@ Partial Public Class main_form
         End If
     End Sub
 
-    Private Sub graph_panel_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub graph_panel_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles graph_panel.PanelMouseLeave
         graph_panel.Capture = False
         ' release mouse if we leave the area
     End Sub
 
-    Private Sub graph_panel_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub graph_panel_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles graph_panel.PanelMouseEnter
     End Sub
 
     Public Sub play_restart()
@@ -330,7 +330,7 @@ Partial Public Class main_form
         End If
     End Sub
 
-    Private Sub lstConfig_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub lstConfig_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstConfig.DoubleClick
         Dim lst As ListView = CType(sender, ListView)
         Dim path As String = CType(lst.SelectedItems(0).Tag, String)
 
@@ -352,7 +352,7 @@ Partial Public Class main_form
     End Sub
 
 
-    Private Sub lstSensor_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub lstSensor_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstSensor.SelectedIndexChanged
         If lstSensor.SelectedItems.Count <= 0 Then Exit Sub
 
         ' The tag holds the playlist index, a NUL character, then the absolute time to seek to.
@@ -367,7 +367,7 @@ Partial Public Class main_form
         play_index(c.playlist_index, t - c.t0)
     End Sub
 
-    Private Sub graph_panel_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub graph_panel_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles graph_panel.Resize
         update_graph()
     End Sub
 
@@ -422,7 +422,7 @@ Partial Public Class main_form
     ''' <summary>
     ''' Copy data is refreshed before the ignore check, so programmatic selections still update it.
     ''' </summary>
-    Private Sub lstFiles_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub lstFiles_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstFiles.SelectedIndexChanged
         Dim lst As ListView = CType(sender, ListView)
         list_clips_available(lst)
 
@@ -445,7 +445,7 @@ Partial Public Class main_form
     ''' Each repaint calls clip_current, which keeps the cursor, window title and list selection in
     ''' step with the player.
     ''' </summary>
-    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         Me.graph_panel.Invalidate()
     End Sub
 
@@ -506,16 +506,16 @@ Partial Public Class main_form
         Next
     End Sub
 
-    Private Sub menu_update_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub menu_update_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menu_update.Click
         Dim dlg As New form_update(Me)
         dlg.ShowDialog()
     End Sub
 
-    Private Sub menu_exit_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub menu_exit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menu_exit.Click
         Me.Close()
     End Sub
 
-    Private Sub graph_panel_Paint_bg(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub graph_panel_Paint_bg(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles graph_panel.PanelPaintBG
         Dim gr As System.Drawing.Graphics = e.Graphics
         If graph_bg Is Nothing Then Exit Sub
 
@@ -524,7 +524,7 @@ Partial Public Class main_form
         Me.graph_draw_selection(gr)
     End Sub
 
-    Private Sub graph_panel_Paint_fg(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub graph_panel_Paint_fg(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles graph_panel.PanelPaintFG
         Dim gr As System.Drawing.Graphics = e.Graphics
         If graph_bg Is Nothing Then Exit Sub
 
@@ -532,7 +532,7 @@ Partial Public Class main_form
     End Sub
 
 
-    Private Sub lstFiles_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
+    Private Sub lstFiles_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles lstFiles.DragDrop
 
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             Dim files As String() = CType(e.Data.GetData(DataFormats.FileDrop), String())
@@ -546,7 +546,7 @@ Partial Public Class main_form
         End If
     End Sub
 
-    Private Sub lstFiles_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
+    Private Sub lstFiles_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles lstFiles.DragEnter
 
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             e.Effect = DragDropEffects.Copy
@@ -555,7 +555,7 @@ Partial Public Class main_form
         End If
     End Sub
 
-    Private Sub menu_about_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub menu_about_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menu_about.Click
         Dim dlg As New form_about(Me)
         dlg.ShowDialog()
     End Sub
@@ -564,7 +564,7 @@ Partial Public Class main_form
     ''' The displayed columns 0 to 2 map to their sort-key columns. Any other column sorts by
     ''' itself.
     ''' </summary>
-    Private Sub lstSensor_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs)
+    Private Sub lstSensor_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles lstSensor.ColumnClick
         Dim col As Integer = e.Column
 
         ' map nickname to sort-key column number
@@ -838,7 +838,7 @@ Partial Public Class main_form
         Return ret
     End Function
 
-    Private Sub main_form_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub main_form_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         is_closing = True
         Me.Reset(False)
         Me.options_save()
@@ -855,15 +855,15 @@ Partial Public Class main_form
         menu_edit_copy_popup.Enabled = Me.clip_data IsNot Nothing
     End Sub
 
-    Private Sub menu_copy_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub menu_copy_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menu_copy.Click
         System.Windows.Forms.Clipboard.SetDataObject(clip_data)
     End Sub
 
-    Private Sub menu_edit_copy_popup_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub menu_edit_copy_popup_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menu_edit_copy_popup.Click
         menu_copy_Click(sender, e)
     End Sub
 
-    Private Sub menu_edit_popup_Popup(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub menu_edit_popup_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles menu_edit_popup.Popup
     End Sub
 
     Private Sub menu_explore_gsx_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -874,7 +874,7 @@ Partial Public Class main_form
     ''' Mouse moves fire repeatedly while the button is held. The file list is rebuilt each time,
     ''' and DoDragDrop runs its own loop until the drop ends.
     ''' </summary>
-    Private Sub lstFiles_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub lstFiles_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lstFiles.MouseMove
 
         ' we want to capture initiate of left-click-drag drag-drop but not disturb left-click select
         If e.Button <> Windows.Forms.MouseButtons.Left Then
@@ -897,7 +897,7 @@ Partial Public Class main_form
     ''' Clip saving needs distinct endpoints, so a cleared selection (-1, -1) disables it. Calling
     ''' clip_current here also updates the title and list selection.
     ''' </summary>
-    Private Sub menu_sel_Popup(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub menu_sel_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles menu_sel.Popup
         ' only allow clip save with valid selection
         menu_clip_save.Enabled = (sel_t1 <> sel_t0)
         menu_clip_email.Enabled = menu_clip_save.Enabled

@@ -5,7 +5,7 @@ Partial Class main_form
     ' lstConfig methods
     '
 
-    Private Sub lstConfig_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub lstConfig_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstConfig.SelectedIndexChanged
 
     End Sub 'lstConfig_SelectedIndexChanged
 
@@ -13,7 +13,7 @@ Partial Class main_form
     ' Options menu
     '
 
-    Private Sub mnu_options_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnu_options_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_options.Click
 
         ' Playback is paused for the modal dialog and restored by pause_pop once it closes; an
         ' exit between the two would leave the pause pushed.
@@ -30,7 +30,7 @@ Partial Class main_form
     ' View menu (video-views depend on the video-clip selected in the tree-view)
     '
 
-    Private Sub menu_view_gps_mapping_show_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub menu_view_gps_mapping_show_Click(sender As System.Object, e As System.EventArgs) Handles menu_view_gps_mapping_show.Click
         ' The menu text itself holds the toggle state; text matching neither constant does
         ' nothing.
         If menu_view_gps_mapping_show.Text.Equals(SHOW_GPS_MAP) Then
@@ -40,7 +40,7 @@ Partial Class main_form
         End If
     End Sub
 
-    Private Sub menu_view_vehicle_locator_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub menu_view_vehicle_locator_Click(sender As System.Object, e As System.EventArgs) Handles menu_view_vehicle_locator.Click
         ' The stored registry setting, read before the flag changes, decides which way to toggle;
         ' the flag and menu text are set before the key is saved at the end.
         If (GetVehicleLocatorKey()) Then
@@ -64,7 +64,7 @@ Partial Class main_form
         SetVehicleLocatorKey()
     End Sub 'menu_view_vehicle_locator_Click
 
-    Private Sub menu_view_vehicle_route_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub menu_view_vehicle_route_Click(sender As System.Object, e As System.EventArgs) Handles menu_view_vehicle_route.Click
         If (GetVehicleRouteKey()) Then
             ' Return to false, i.e do not show the toolbar
             m_bShowVehicleRoute = False
@@ -91,7 +91,7 @@ Partial Class main_form
         SetVehicleRouteKey()
     End Sub 'menu_view_vehicle_route_Click
 
-    Private Sub menu_view_vehicle_markers_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub menu_view_vehicle_markers_Click(sender As System.Object, e As System.EventArgs) Handles menu_view_vehicle_markers.Click
         If (GetVehicleMarkersKey()) Then
             ' Return to false, i.e do not show the toolbar
             m_bShowVehicleMarkers = False
@@ -250,15 +250,15 @@ Partial Class main_form
     End Sub 'open_url
 
 
-    Private Sub mnu_support_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnu_support_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_support.Click
         open_url(support_url)
     End Sub 'mnu_support_Click
 
-    Private Sub mnu_readme_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnu_readme_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_readme.Click
         open_url(System.IO.Path.Combine(gsx_dir, "readme.htm"))
     End Sub 'mnu_readme_Click
 
-    Private Sub menu_help_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_help_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_help.Popup
         ' The support item appears only when support_url is non-empty; the readme item is always
         ' hidden.
         mnu_support.Visible = Len(support_url) > 0
@@ -285,7 +285,7 @@ Partial Class main_form
         file_open(New String() {tsi.m_filepath})
     End Sub 'menu_mru_Click
 
-    Private Sub menu_recent_Popup(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub menu_recent_Popup(ByVal sender As Object, ByVal e As EventArgs) Handles menu_recent.Popup
         Try
             m_mru.MakeSubMenu(Me.menu_recent.MenuItems, AddressOf menu_mru_Click)
         Catch ex As Exception
@@ -374,12 +374,12 @@ Partial Class main_form
         End With
     End Sub 'clip
 
-    Private Sub menu_clip_save_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_clip_save_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_clip_save.Click
         sel_mail = False
         clip()
     End Sub 'menu_clip_save_Click
 
-    Private Sub menu_clip_email_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_clip_email_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_clip_email.Click
         sel_mail = True
         clip()
     End Sub 'menu_clip_email_Click
@@ -388,7 +388,7 @@ Partial Class main_form
     ' Save still
     '
 
-    Private Sub menu_still_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_still_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_still.Click
         Dim still As String
         Dim c As VideoClip
 
@@ -408,7 +408,7 @@ Partial Class main_form
         End Try
     End Sub 'menu_still_Click
 
-    Private Sub menu_still_email_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_still_email_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_still_email.Click
         Dim fname, title_prefix, smessage, stitle, sfile As String
         Dim c As VideoClip
 
@@ -439,39 +439,39 @@ Partial Class main_form
     ' Edit menu
     '
 
-    Private Sub menu_edit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_edit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_edit.Click
 
     End Sub 'menu_edit_Click
 
-    Private Sub menu_main_edit_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_main_edit_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_edit.Popup
 
     End Sub 'menu_main_edit_Popup
 
-    Private Sub menu_file_save_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_file_save_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_file_save.Click
 
     End Sub 'menu_file_save_Click
 
-    Private Sub menu_file_save_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_file_save_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_file_save.Popup
         menu_sel_Popup(sender, e)
     End Sub 'menu_file_save_Popup
 
-    Private Sub menu_file_email_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_file_email_Popup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_file_email.Popup
         menu_sel_Popup(sender, e)
     End Sub 'menu_file_email_Popup
 
-    Private Sub menu_file_save_clip_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_file_save_clip_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_file_save_clip.Click
         menu_clip_save_Click(sender, e)
     End Sub 'menu_file_save_clip_Click
 
-    Private Sub menu_file_email_clip_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_file_email_clip_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_file_email_clip.Click
         menu_clip_email_Click(sender, e)
     End Sub 'menu_file_email_clip_Click
 
-    Private Sub menu_file_save_still_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_file_save_still_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_file_save_still.Click
         menu_still_Click(sender, e)
     End Sub 'menu_file_save_still_Click
 
-    Private Sub menu_file_email_still_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_file_email_still_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_file_email_still.Click
         menu_still_email_Click(sender, e)
     End Sub 'menu_file_email_still_Click
 
@@ -504,7 +504,7 @@ Partial Class main_form
     ' UI manipulation of the "filtered clip view" based on date selection
     '
 
-    Private Sub menu_view_clip_filter_all_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub menu_view_clip_filter_all_Click(ByVal sender As Object, ByVal e As EventArgs) Handles menu_view_clip_filter_all.Click
         lastView = ViewType.ALL
         SetLastViewKey(lastView)
         SetViewAll()
@@ -513,7 +513,7 @@ Partial Class main_form
         FilterList("")
     End Sub
 
-    Private Sub menu_view_clip_filter_by_date_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub menu_view_clip_filter_by_date_Click(ByVal sender As Object, ByVal e As EventArgs) Handles menu_view_clip_filter_by_date.Click
         lastView = ViewType.FILTER_DATE
         SetLastViewKey(lastView)
         SetViewByDate()
@@ -632,7 +632,7 @@ Partial Class main_form
             End If
             files_loaded += 1
             ' VB "/" divides as floating point, so 3 of 12 files reports 0.25.
-            prog.g(files_loaded / filenames.Length, Nothing)
+            prog.setprogress(files_loaded / filenames.Length, Nothing)
             ' Cancelling returns before anything is added to bus_clips or the playlist, so a
             ' cancelled load adds no clips.
             If prog.Cancelled Then Exit Sub

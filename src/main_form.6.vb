@@ -373,7 +373,7 @@ Partial Public Class main_form
 
                 If prog.Cancelled Then Exit Sub
                 ic += 1
-                prog.g(CDbl(ic) / CDbl(nc), Nothing)
+                prog.setprogress(CDbl(ic) / CDbl(nc), Nothing)
             Next
             y1 = bus.y0 + y_off
 
@@ -578,7 +578,7 @@ SKIP_MIN_MAX:
     End Sub
 
 
-    Private Sub MonthCalendar_DateSelected(ByVal sender As Object, ByVal e As System.Windows.Forms.DateRangeEventArgs)
+    Private Sub MonthCalendar_DateSelected(ByVal sender As Object, ByVal e As System.Windows.Forms.DateRangeEventArgs) Handles MonthCalendar.DateSelected
         ' retrieve the selected date
         If e Is Nothing Then Exit Sub
 

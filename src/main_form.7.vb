@@ -10,7 +10,7 @@ Partial Public Class main_form
     Private Declare Function MapiCompose Lib "smplmapi.dll" (ByVal subject As String, ByVal body As String, ByVal attach_paths As String) As Integer
 
     Public exe_path As String
-    Public product_name As String
+    Public product_name As String = ""
     Friend WithEvents menu_view_di_off As System.Windows.Forms.MenuItem
     Friend WithEvents menu_view_di_forced As System.Windows.Forms.MenuItem
     Friend WithEvents menu_view_di_automatic As System.Windows.Forms.MenuItem
@@ -164,7 +164,7 @@ Partial Public Class main_form
             m_webPageState = PageStates.None
         End If
     End Sub
-    Private Sub menu_view_gps_mapping_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub menu_view_gps_mapping_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menu_view_gps_mapping.Popup
         If (m_form_gps IsNot Nothing) Then
             If (m_form_gps.Visible) Then
                 menu_view_gps_mapping_show.Text = HIDE_GPS_MAP
@@ -188,7 +188,7 @@ Partial Public Class main_form
         End If
     End Sub
 
-    Private Sub menu_view_di_off_click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_view_di_off_click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_view_di_off.Click
         menu_view_di_off.Checked = True
         menu_view_di_forced.Checked = False
         menu_view_di_automatic.Checked = False
@@ -197,7 +197,7 @@ Partial Public Class main_form
         SetDeinterlaceFilter(DeinterlaceFilters.nDeinterlaceFilterOff)
     End Sub
 
-    Private Sub menu_view_di_forced_click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_view_di_forced_click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_view_di_forced.Click
         menu_view_di_off.Checked = False
         menu_view_di_forced.Checked = True
         menu_view_di_automatic.Checked = False
@@ -205,7 +205,7 @@ Partial Public Class main_form
         SetDeinterlaceFilter(DeinterlaceFilters.nDeinterlaceFilterForced)
     End Sub
 
-    Private Sub menu_view_di_automatic_click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_view_di_automatic_click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_view_di_automatic.Click
         menu_view_di_off.Checked = False
         menu_view_di_forced.Checked = False
         menu_view_di_automatic.Checked = True
@@ -289,16 +289,16 @@ Partial Public Class main_form
             MsgBox("There was an error extracting clip: " + ex.Message + vbCrLf + ex.StackTrace, MsgBoxStyle.Information, "Error extracting clip")
         End Try
     End Sub
-    Private Sub SaveClipProgress(ByVal sender As Object, ByVal evnt As AxGLPlayerCtlLib.Events_SaveClipProgressEvent)
+    Private Sub SaveClipProgress(ByVal sender As Object, ByVal evnt As AxGLPlayerCtlLib.Events_SaveClipProgressEvent) Handles m_player.SaveClipProgress
         Dim dproc As Double
         Try
             dproc = evnt.part
             Dim dmax As Double = evnt.total
-            prog.percent_complete(dmax / 100, Nothing)
+            prog.setprogress(dmax / 100, Nothing)
         Catch ex As Exception
         End Try
     End Sub
-    Private Sub SaveClipComplete(ByVal sender As Object, ByVal evnt As AxGLPlayerCtlLib.Events_SaveClipCompleteEvent)
+    Private Sub SaveClipComplete(ByVal sender As Object, ByVal evnt As AxGLPlayerCtlLib.Events_SaveClipCompleteEvent) Handles m_player.SaveClipComplete
         Try
             Dim result As Integer = evnt.result
 
@@ -366,7 +366,7 @@ Partial Public Class main_form
         Dim x1 As Long
     End Structure
 
-    Private Sub GPSRefresh(ByVal sender As Object, ByVal evnt As AxGLPlayerCtlLib.Events_GPSRefreshEvent)
+    Private Sub GPSRefresh(ByVal sender As Object, ByVal evnt As AxGLPlayerCtlLib.Events_GPSRefreshEvent) Handles m_player.GPSRefresh
         If (m_form_gps Is Nothing) Then
             Exit Sub
         End If

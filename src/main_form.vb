@@ -553,6 +553,144 @@ Partial Public Class main_form
 
 #End Region
 
+
+    Public Sub New()
+        MyBase.New()
+        bus_clips = New Collection
+        sel_cameras = New Collection
+        m_timezone_guess = New Collection
+        m_mru = New MRU
+        InitializeComponent()
+        product_label()
+        AddHandler Load, Sub() main_form_Load()
+    End Sub
+
+    <STAThread()> Public Shared Sub Main()
+        Application.Run(New main_form)
+    End Sub
+
+    Private components As System.ComponentModel.IContainer
+    Friend WithEvents main_menu As System.Windows.Forms.MainMenu
+    Friend WithEvents menu_file As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_file_open As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_recent As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem6 As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_file_save As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_file_save_clip As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_file_save_still As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_file_email As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_file_email_clip As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_file_email_still As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_update As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem3 As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_exit As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_edit As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItem2 As System.Windows.Forms.MenuItem
+    Friend WithEvents mnu_options As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_view As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_view_clip_filter As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_view_clip_filter_all As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_view_clip_filter_by_date As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_view_gps_mapping As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_view_vehicle_locator As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_view_vehicle_route As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_view_vehicle_markers As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_view_di As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_help As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_about As System.Windows.Forms.MenuItem
+    Friend WithEvents mnu_support As System.Windows.Forms.MenuItem
+    Friend WithEvents mnu_readme As System.Windows.Forms.MenuItem
+    Friend WithEvents Splitter2 As System.Windows.Forms.Splitter
+    Friend WithEvents imgSensor As System.Windows.Forms.ImageList
+    Friend WithEvents Splitter3 As System.Windows.Forms.Splitter
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents lstFiles As System.Windows.Forms.ListView
+    Friend WithEvents menu_edit_popup As System.Windows.Forms.ContextMenu
+    Friend WithEvents menu_edit_copy_popup As System.Windows.Forms.MenuItem
+    Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
+    Friend WithEvents lstSensor As System.Windows.Forms.ListView
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents lstConfig As System.Windows.Forms.ListView
+    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents menu_sel As System.Windows.Forms.ContextMenu
+    Friend WithEvents menu_clip_save As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_clip_email As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_still As System.Windows.Forms.MenuItem
+    Friend WithEvents menu_still_email As System.Windows.Forms.MenuItem
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Friend WithEvents StatusBar1 As System.Windows.Forms.StatusBar
+    Friend WithEvents graph_panel As zalratix.ScrollImage
+
+    Private Declare Function GetLongPathName Lib "kernel32.dll" Alias "GetLongPathNameA" (ByVal lpszShortPath As String, ByVal lpszLongPath As String, ByVal cchBuffer As Integer) As Integer
+    Private Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
+    Private Const SW_SHOWDEFAULT As Integer = 10
+
+    Private Const SHOW_VEHICLE_LOCATOR As String = "Show Vehicle Locator"
+    Private Const HIDE_VEHICLE_LOCATOR As String = "Hide Vehicle Locator"
+    Private Const SHOW_VEHICLE_ROUTE As String = "Show Vehicle Route"
+    Private Const HIDE_VEHICLE_ROUTE As String = "Hide Vehicle Route"
+    Private Const SHOW_VEHICLE_MARKERS As String = "Show Vehicle Markers"
+    Private Const HIDE_VEHICLE_MARKERS As String = "Hide Vehicle Markers"
+
+    Public Enum ViewType As Integer
+        ALL = 0
+        FILTER_DATE = 1
+    End Enum
+
+    Public Enum DeinterlaceFilters As Integer
+        nDeinterlaceFilterOff = 0
+        nDeinterlaceFilterForced = 1
+        nDeinterlaceFilterAuto = 255
+    End Enum
+
+    ' Product strings, read from gkproduct.ini by product_label.
+    Public product As String = ""
+    Public product_short As String = ""
+    Public product_my As String = ""
+    Public product_flags As String = ""
+    Public product_company As String = ""
+    Public support_url As String = ""
+    Public icon_path As String = ""
+
+    ' The recording folder last opened, ending in a backslash.
+    Public gsx_dir As String = ""
+
+    Public sensor_template() As sensor
+    Public sensor_ignore_prompt_enabled As Boolean = True
+    Public sensor_ignore_prompt_revert As Boolean = False
+    ' Readings per second of the busiest sensor from which the user is asked to ignore sensors.
+    Public sensor_ignore_prompt_min As Double = 10
+
+    ' Seconds between clips after which sensor states start afresh.
+    Public clip_break_time As Double = 60
+
+    ' Options
+    Public modriff_size As Integer = 0
+    Public subvideo_pause As Boolean = False
+
+    ' Palettes: sensor markers cycle through m_sSensorColour, bus routes through m_BusIDColour.
+    Public m_sSensorColour() As String = {"#FF0000", "#00A000", "#0000FF", "#FF8000", "#A000A0"}
+    Public m_BusIDColour() As Integer = {&HFF, &HFF00, &HFF0000, &HFFFF}
+
+    ' Graph
+    Public time_intervals() As time_interval
+    Public time_total As Double
+    Public time_min As Double
+    Public time_max As Double
+    Public graph_bg As Bitmap
+    Public graph_fg As Bitmap
+    Public graph_sec_per_pixel As Double = 1.0
+    Public graph_bus_height As Integer = 50
+
+    Private clip_data As IDataObject
+    Private lstFiles_ignore As Boolean
+    Private is_closing As Boolean
+    Private m_mru As MRU
+
 #Region " Other Events "
 
     Public Sub config_load_dir(ByVal d As String)
@@ -624,7 +762,7 @@ Partial Public Class main_form
 
     End Sub
 
-    Private Sub menu_file_open_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub menu_file_open_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_file_open.Click
 
         Dim ofd As New OpenFileDialog()
         With ofd
