@@ -1,0 +1,35 @@
+Imports System.Reflection
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Starts the real main window as Sub Main does and reaches its members the way the program's
+''' own code does.
+''' </summary>
+Public Module TestSupport
+
+    Public Function StartMainForm() As main_form
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Zalratix", False)
+        Dim f As New main_form()
+        f.Show()
+        Pump()
+        Return f
+    End Function
+
+    Public Sub Pump(Optional ByVal times As Integer = 5)
+        For i As Integer = 1 To times
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Next
+    End Sub
+
+    ''' <summary>A member of the form, private or not.</summary>
+    Public Function Field(ByVal o As Object, ByVal name As String) As Object
+        Return o.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(o)
+    End Function
+
+    Public Function Invoke(ByVal o As Object, ByVal name As String, ParamArray args() As Object) As Object
+        Return o.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(o, args)
+    End Function
+
+End Module
