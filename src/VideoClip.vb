@@ -376,11 +376,11 @@ Public Class VideoClip
             path_list(0) = path
 
             path_dir = System.IO.Path.GetDirectoryName(path)
-            ' ext_0 and camera_0 are 1-based positions of the last "." and of the last "\" before
+            ' ext_0 and camera_0 are 1-based positions of the last "." and of the last separator before
             ' it. The 0-based Substring(camera_0, ext_0 - camera_0 - 1) is therefore the bare file
             ' name: for "C:\v\abc.avi", the positions 5 and 9 give "abc".
             Dim ext_0 As Integer = InStrRev(path, ".")
-            Dim camera_0 As Integer = InStrRev(path, "\", ext_0)
+            Dim camera_0 As Integer = InStrRev(path, System.IO.Path.DirectorySeparatorChar, ext_0)
             Dim dir As DirectoryInfo = _
                 My.Computer.FileSystem.GetDirectoryInfo(path_dir)
 

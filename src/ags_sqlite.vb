@@ -1,10 +1,12 @@
+Imports System.Runtime.InteropServices
+
 Module ags_sqlite
 
     ''' <summary>
     ''' Declare without Ansi or Unicode marshals strings as ANSI. Handles are 32-bit Integers, and 0
     ''' stands for no open database.
     ''' </summary>
-    Public Declare Function sqlite_open Lib "ags_sqlite.dll" (ByVal filename As String, ByVal mode As Integer, ByRef errstr As String) As Integer
+    Public Declare Function sqlite_open Lib "ags_sqlite.dll" (ByVal filename As String, ByVal mode As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef errstr As String) As Integer
     Public Declare Sub sqlite_close Lib "ags_sqlite.dll" (ByVal DB_Handle As Integer)
     Public Declare Function sqlite_last_insert_rowid Lib "ags_sqlite.dll" (ByVal DB_Handle As Integer) As Integer
     Public Declare Function sqlite_changes Lib "ags_sqlite.dll" (ByVal DB_Handle As Integer) As Integer
@@ -13,7 +15,7 @@ Module ags_sqlite
     Public Declare Function ags_sqlite_libversion Lib "ags_sqlite.dll" () As String
     Public Declare Function ags_sqlite_get_table2 Lib "ags_sqlite.dll" (ByVal DB_Handle As Integer, ByVal SQLString As String, ByRef errstr As String, ByRef tbl As VariantType(,)) As Integer
     Public Declare Function ags_sqlite_get_table3 Lib "ags_sqlite.dll" (ByVal DB_Handle As Integer, ByVal sql As String) As Integer
-    Public Declare Function sqlite_get_table Lib "ags_sqlite.dll" (ByVal DB_Handle As Integer, ByVal SQLString As String, ByRef results As Integer, ByRef rows As Integer, ByRef cols As Integer, ByRef errstr As String) As Integer
+    Public Declare Function sqlite_get_table Lib "ags_sqlite.dll" (ByVal DB_Handle As Integer, ByVal SQLString As String, ByRef results As Integer, ByRef rows As Integer, ByRef cols As Integer, <MarshalAs(UnmanagedType.LPStr)> ByRef errstr As String) As Integer
     Public Declare Function sqlite_free_table Lib "ags_sqlite.dll" (ByVal results As Integer) As Integer
     Public Declare Function ags_sqlite_get_result_buf Lib "ags_sqlite.dll" (ByVal results As Integer, ByVal row As Integer, ByVal col As Integer, ByVal nrows As Integer, ByVal ncols As Integer, ByVal buf As String, ByVal len As Integer) As Integer
 

@@ -457,7 +457,7 @@ Partial Public Class main_form
 
     Private m_bHasBeenActivated As Boolean
 
-    Private Sub main_form_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub main_form_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated, Me.Shown
         BringToFront()
         ' Activated fires each time the form regains focus. Files are opened only on the first
         ' activation.

@@ -663,10 +663,11 @@ Partial Class main_form
             Next
         End If
 
-        ' The playlist is cleared and rebuilt from every clip in bus_clips, not only the files
-        ' loaded by this call.
+        ' The playlist and the clip list are cleared and rebuilt from every clip in bus_clips, not
+        ' only the files loaded by this call.
         If Not m_player Is Nothing Then
             m_player.PlayListClear()
+            ClearClipList()
             index = 0
             For Each basebus In bus_clips
                 For Each basec In basebus.clips
