@@ -542,6 +542,7 @@ Partial Public Class main_form
                 Dim temp As String = path
                 temp = temp.Substring(temp.LastIndexOf("\") + 1)
             Next
+            file_open(files)
 
         End If
     End Sub

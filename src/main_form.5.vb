@@ -522,12 +522,12 @@ Partial Class main_form
     End Sub
 
     ''' <summary>
-    ''' The array is grown one slot per name, ending at the length of l; an empty l leaves
-    ''' m_playList unchanged.
+    ''' The array is grown one slot per name, so the names of l follow those already cached; an
+    ''' empty l leaves m_playList unchanged.
     ''' </summary>
     Public Sub CachePlayList(ByVal l() As String)
         Dim x As String = Nothing
-        Dim index As Integer = 0
+        Dim index As Integer = If(m_playList Is Nothing, 0, m_playList.Length)
         Try
             For Each x In l
                 ReDim Preserve m_playList(index)
@@ -541,7 +541,7 @@ Partial Class main_form
     Public Sub AddVideoDate(ByVal name() As String)
         Dim y As String = Nothing
         Dim z As String = Nothing
-        Dim index As Integer = 0
+        Dim index As Integer = If(m_sVideoDates Is Nothing, 0, m_sVideoDates.Length)
         Dim exists As Boolean
 
         ' Two file name forms are accepted: an underscore form with a camera tag, and a hyphen

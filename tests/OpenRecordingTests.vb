@@ -49,4 +49,66 @@ Public Class OpenRecordingTests
         Assert.True(f.graph_panel.ImageBG.Width >= f.graph_panel.Width)
     End Sub
 
+    Private Function ShownIds() As String()
+        Return f.lstFiles.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub ByDateShowsOnlyTheChosenDaysClipsAndIsKeptForTheNextStart()
+        f.file_open({rec.Root})
+        f.menu_view_clip_filter_by_date.PerformClick()
+        Assert.True(f.MonthCalendar.Visible)
+        Assert.Equal({New Date(2009, 10, 30), New Date(2009, 10, 31)}, f.MonthCalendar.BoldedDates.OrderBy(Function(d) d).ToArray())
+
+        Dim day As New Date(2009, 10, 31)
+        Invoke(f, "MonthCalendar_DateSelected", f.MonthCalendar, New DateRangeEventArgs(day, day))
+        Assert.Equal({"bus7"}, ShownIds())
+        day = New Date(2009, 10, 30)
+        Invoke(f, "MonthCalendar_DateSelected", f.MonthCalendar, New DateRangeEventArgs(day, day))
+        Assert.Equal({"bus12", "bus12"}, ShownIds())
+
+        Using g As main_form = StartMainForm(True)
+            Assert.Equal(1, g.lastView)
+            Assert.True(g.MonthCalendar.Visible)
+        End Using
+
+        f.menu_view_clip_filter_all.PerformClick()
+        Assert.False(f.MonthCalendar.Visible)
+        Assert.Equal(3, f.lstFiles.Items.Count)
+    End Sub
+
+    <Fact>
+    Public Sub RecentFilesListsTheFolderAtTheNextStartAndOpensIt()
+        f.file_open({rec.Root})
+        f.Close()
+        Using g As main_form = StartMainForm(True)
+            GetType(MenuItem).GetMethod("OnPopup", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(g.menu_recent, {EventArgs.Empty})
+            Assert.Equal(rec.Root, g.menu_recent.MenuItems(0).Text)
+            g.menu_recent.MenuItems(0).PerformClick()
+            Assert.Equal(3, g.lstFiles.Items.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FilesDroppedOnTheClipListOpen()
+        Dim data As New DataObject(DataFormats.FileDrop, {Path.Combine(rec.Root, "video", "bus7-20091031-080000-00.avi")})
+        Invoke(f, "lstFiles_DragDrop", f.lstFiles, New DragEventArgs(data, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+        Assert.Equal({"bus7"}, ShownIds())
+    End Sub
+
+    <Fact>
+    Public Sub CancelDuringLoadLeavesAnEmptyView()
+        Dim prog As Progress = Field(f, "prog")
+        Dim t As New Timer With {.Interval = 1}
+        AddHandler t.Tick, Sub()
+                               t.Stop()
+                               prog.cmd_cancel.PerformClick()
+                           End Sub
+        t.Start()
+        f.file_open({rec.Root})
+        Assert.Empty(f.lstFiles.Items)
+        Assert.Empty(f.lstSensor.Items)
+        Assert.Equal(0, f.bus_clips_total())
+    End Sub
+
 End Class

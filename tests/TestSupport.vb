@@ -8,9 +8,12 @@ Imports System.Reflection
 ''' </summary>
 Public Module TestSupport
 
-    Public Function StartMainForm() As main_form
-        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Zalratix", False)
+    ''' <summary>A new main window, shown; the settings are cleared first unless keepSettings.
+    ''' The runner's own command line is not opened.</summary>
+    Public Function StartMainForm(Optional ByVal keepSettings As Boolean = False) As main_form
+        If Not keepSettings Then Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Zalratix", False)
         Dim f As New main_form()
+        f.GetType().GetField("m_bHasBeenActivated", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(f, True)
         f.Show()
         Pump()
         Return f
