@@ -64,6 +64,12 @@ Namespace AxGLPlayerCtlLib
 
         Public Property OcxState As AxHost.State
 
+        Public ReadOnly Property StatusText As String
+            Get
+                Return m_status
+            End Get
+        End Property
+
         Public ReadOnly Property DeinterlaceFilter As Integer
             Get
                 Return m_deinterlace

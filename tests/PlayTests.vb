@@ -1,0 +1,105 @@
+Public Class PlayTests
+    Implements IDisposable
+
+    Private ReadOnly rec As New TestRecording()
+    Private ReadOnly f As main_form = StartMainForm()
+
+    Public Sub New()
+        f.file_open({rec.Root})
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        f.Close()
+        rec.Delete()
+    End Sub
+
+    Private Function ClipOf(ByVal busid As String) As VideoClip
+        For Each b As BusVideos In Field(f, "bus_clips")
+            For Each c As VideoClip In b.clips
+                If c.busid = busid AndAlso c.path_smi <> "" Then Return c
+            Next
+        Next
+        Return Nothing
+    End Function
+
+    Private Sub Mouse(ByVal name As String, ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
+        Invoke(f, name, f.graph_panel, New MouseEventArgs(button, 1, x, y, 0))
+    End Sub
+
+    <Fact>
+    Public Sub SelectingAClipPlaysItAndTheTitleAndSelectionFollowThePlayer()
+        Dim bus7 = ClipOf("bus7")
+        f.lstFiles.Items.Cast(Of ListViewItem).First(Function(i) CInt(i.Tag) = bus7.playlist_index).Selected = True
+        Assert.Equal(CInt(bus7.playlist_index), f.m_player.GetPlayListIndex())
+        Assert.Same(bus7, f.clip_current())
+        Assert.Equal("Zalratix Viewer - " & bus7.path(-1), f.Text)
+
+        ' The player moves on to another clip: clip_current follows it in the title and the list.
+        Dim bus12 = ClipOf("bus12")
+        f.m_player.SetPlayListIndex(CInt(bus12.playlist_index))
+        f.m_player.SetPlayTime(12)
+        Dim c = f.clip_current()
+        Assert.Same(bus12, c)
+        Assert.InRange(c.t - c.t0, 12, 13)
+        Assert.Equal(CInt(bus12.playlist_index), CInt(f.lstFiles.SelectedItems(0).Tag))
+        Assert.Contains(bus12.path(-1), f.Text)
+    End Sub
+
+    <Fact>
+    Public Sub GraphMapsXToTimeForSeekDragAndStatus()
+        Dim c = ClipOf("bus12")
+        Assert.True(c.x1 > c.x0)
+        Dim y = CInt((c.y0 + c.y1) / 2)
+        Dim quarter = CInt(c.x0 + (c.x1 - c.x0) / 4)
+        Dim half = CInt(c.x0 + (c.x1 - c.x0) / 2)
+
+        ' A click seeks to the time under the pointer.
+        Mouse("graph_panel_MouseDown", MouseButtons.Left, half, y)
+        Mouse("graph_panel_MouseUp", MouseButtons.Left, half, y)
+        Assert.Equal(CInt(c.playlist_index), f.m_player.GetPlayListIndex())
+        Dim expected = (half - c.x0) * (c.t1 - c.t0) / (c.x1 - c.x0)
+        Assert.InRange(f.m_player.GetPlayTime(), expected - 0.5, expected + 1)
+
+        ' A drag back to the quarter selects that span, earlier end first.
+        Mouse("graph_panel_MouseDown", MouseButtons.Left, half, y)
+        Mouse("graph_panel_MouseMove", MouseButtons.Left, quarter, y)
+        Mouse("graph_panel_MouseUp", MouseButtons.Left, quarter, y)
+        Dim t0 As Double = Field(f, "sel_t0"), t1 As Double = Field(f, "sel_t1")
+        Assert.Equal(c.t0 + (quarter - c.x0) * (c.t1 - c.t0) / (c.x1 - c.x0), t0, 3)
+        Assert.Equal(c.t0 + expected, t1, 3)
+        Assert.Contains("Selected", f.m_player.StatusText)
+
+        ' Moving over the graph shows the time there; a double click clears the selection.
+        Mouse("graph_panel_MouseMove", MouseButtons.None, half, y)
+        Assert.StartsWith("bus12" & vbLf & readable.readable_date(c.timezone_offset(c.t0 + expected)), f.m_player.StatusText)
+        Invoke(f, "graph_panel_DblClk", f.graph_panel, EventArgs.Empty)
+        Assert.False(CBool(Field(f, "sel_ok")))
+    End Sub
+
+    <Fact>
+    Public Sub SelectingASensorEventSeeksToIt()
+        f.TabControl1.SelectedTab = f.TabPage3
+        Pump()
+        Dim item = f.lstSensor.Items.Cast(Of ListViewItem).First(Function(i) i.SubItems(3).Text = "5")
+        item.Selected = True
+        Pump()
+        Dim c = ClipOf("bus12")
+        Assert.Equal(CInt(c.playlist_index), f.m_player.GetPlayListIndex())
+        Assert.InRange(f.m_player.GetPlayTime(), 40, 41)
+    End Sub
+
+    <Fact>
+    Public Sub DeinterlacingGoesToThePlayerAndIsKeptForTheNextStart()
+        f.menu_view_di_forced.PerformClick()
+        Assert.Equal(1, f.m_player.DeinterlaceFilter)
+        Assert.True(f.menu_view_di_forced.Checked)
+        Assert.False(f.menu_view_di_off.Checked)
+        Using g As main_form = StartMainForm(True)
+            Assert.True(g.menu_view_di_forced.Checked)
+            Assert.Equal(1, g.m_player.DeinterlaceFilter)
+        End Using
+        f.menu_view_di_automatic.PerformClick()
+        Assert.Equal(255, f.m_player.DeinterlaceFilter)
+    End Sub
+
+End Class
