@@ -1,8 +1,9 @@
 /* Stand-in for the maker's native ags_sqlite.dll, handing on to SQLite 3. Databases and result
  * tables are reached through small integer handles (indexes into the tables below), since the
  * program keeps them in 32-bit Integers. Error texts go back through char** (the declarations
- * marshal errstr as LPStr ByRef). */
+ * marshal errstr as LPStr ByRef). File names take "\" as a separator, as on Windows. */
 #include <sqlite3.h>
+#include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
 
@@ -20,14 +21,18 @@ int sqlite_open(const char *filename, int mode, char **errstr)
 {
     int h;
     sqlite3 *db = NULL;
+    char path[4096], *p;
     (void)mode;
+    snprintf(path, sizeof path, "%s", filename ? filename : "");
+    for (p = path; *p; p++)
+        if (*p == '\\') *p = '/';
     for (h = 1; h < MAX_HANDLES && dbs[h]; h++)
         ;
     if (h == MAX_HANDLES) {
         set_error(errstr, "too many open databases");
         return 0;
     }
-    if (sqlite3_open(filename, &db) != SQLITE_OK) {
+    if (sqlite3_open(path, &db) != SQLITE_OK) {
         set_error(errstr, db ? sqlite3_errmsg(db) : "cannot open database");
         sqlite3_close(db);
         return 0;

@@ -1,6 +1,7 @@
 /* Stand-in for the Windows kernel32 calls that the viewer declares: ini files are read for
  * real; the system folder is the one named by the environment variable ZALRATIX_SYSTEM_DIR;
- * long path names are the names as given (there are no short names here). */
+ * long path names are the names as given (there are no short names here); modules are not
+ * loaded, and memory moves are memmove. */
 #include <ctype.h>
 #include <stdio.h>
 #include <stdlib.h>
@@ -66,4 +67,22 @@ int GetLongPathNameA(const char *shortpath, char *longpath, int size)
     if (!shortpath) return 0;
     if ((int)strlen(shortpath) >= size) return (int)strlen(shortpath) + 1;
     return copy_out(longpath, size, shortpath);
+}
+
+/* Modules are not loaded: each name gets a small handle, which FreeLibrary accepts. */
+int LoadLibraryExA(const char *name, int file, int flags)
+{
+    (void)file;
+    (void)flags;
+    return name && *name ? 1 : 0;
+}
+
+int FreeLibrary(int module)
+{
+    return module != 0;
+}
+
+void RtlMoveMemory(void *dest, const void *src, int length)
+{
+    if (length > 0) memmove(dest, src, (size_t)length);
 }

@@ -6,6 +6,8 @@ Public Class PlayTests
 
     Public Sub New()
         f.file_open({rec.Root})
+        ' The tests call clip_current themselves, as Timer1's repaint does.
+        f.Timer1.Stop()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -2,8 +2,8 @@ Imports System.Runtime.InteropServices
 
 ''' <summary>
 ''' Writes a small recording folder at run time: video\ with two buses in camera-last names (.avi,
-''' .db, .smi), clips\ with one camera-first clip, and config\ with a .gsxcfg. Times are seconds
-''' since 1970 UTC.
+''' .db, .smi), clips\ with one camera-first clip, config\ with a .gsxcfg, and empty clip\ and
+''' still\ for what is saved. Times are seconds since 1970 UTC.
 ''' </summary>
 Public Class TestRecording
     Public ReadOnly Root As String
@@ -15,7 +15,7 @@ Public Class TestRecording
 
     Public Sub New()
         Root = Path.Combine(Path.GetTempPath(), "zalratix-rec-" & Guid.NewGuid().ToString("N"))
-        For Each d In {"video", "clips", "config"}
+        For Each d In {"video", "clips", "config", "clip", "still"}
             Directory.CreateDirectory(Path.Combine(Root, d))
         Next
         Dim video = Path.Combine(Root, "video")

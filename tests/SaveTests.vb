@@ -1,0 +1,130 @@
+Public Class SaveTests
+    Implements IDisposable
+
+    Private ReadOnly rec As New TestRecording()
+    Private ReadOnly outbox As String = Path.Combine(rec.Root, "outbox")
+    Private ReadOnly f As main_form = StartMainForm()
+    Private ReadOnly bus12 As VideoClip
+
+    Public Sub New()
+        Environment.SetEnvironmentVariable("ZALRATIX_OUTBOX", outbox)
+        f.file_open({rec.Root})
+        For Each b As BusVideos In Field(f, "bus_clips")
+            For Each c As VideoClip In b.clips
+                If c.busid = "bus12" AndAlso c.path_smi <> "" Then bus12 = c
+            Next
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        f.Close()
+        rec.Delete()
+    End Sub
+
+    ''' <summary>Drags on bus12's band from 10 s to 35 s into the clip; returns the selection.</summary>
+    Private Function SelectSpan() As Double()
+        Dim y = CInt((bus12.y0 + bus12.y1) / 2)
+        Dim x0 = CInt(bus12.x0 + 10 * (bus12.x1 - bus12.x0) / 60)
+        Dim x1 = CInt(bus12.x0 + 35 * (bus12.x1 - bus12.x0) / 60)
+        Invoke(f, "graph_panel_MouseDown", f.graph_panel, New MouseEventArgs(MouseButtons.Left, 1, x0, y, 0))
+        Invoke(f, "graph_panel_MouseMove", f.graph_panel, New MouseEventArgs(MouseButtons.Left, 1, x1, y, 0))
+        Invoke(f, "graph_panel_MouseUp", f.graph_panel, New MouseEventArgs(MouseButtons.Left, 1, x1, y, 0))
+        Invoke(f, "menu_sel_Popup", f.menu_sel, EventArgs.Empty)
+        Assert.True(f.menu_clip_save.Enabled)
+        Return {CDbl(Field(f, "sel_t0")), CDbl(Field(f, "sel_t1"))}
+    End Function
+
+    <Fact>
+    Public Sub SavedClipHoldsTheVideoAndTheSensorRowsOfTheSpan()
+        Dim span = SelectSpan()
+        f.menu_clip_save.PerformClick()
+
+        Dim name = Text.RegularExpressions.Regex.Replace(bus12.clip_basename(span(0)), "-00$", "")
+        Dim saved = Path.Combine(rec.Root, "clip", name)
+        Assert.Equal(File.ReadAllBytes(bus12.path(0)), File.ReadAllBytes(saved & "-00.avi"))
+        Assert.False(File.Exists(saved & "-01.avi"))
+
+        Dim db = Sqlite.Open(saved & "-00.db")
+        Dim times = Sqlite.Exec(db, "select time from sensor").Select(Function(t) CDbl(t)).ToList()
+        Dim alarms = Sqlite.Exec(db, "select time from sensor where name = ? and value = ?", "3", 1)
+        Dim starts = Sqlite.Exec(db, "select time from sensor where name = ?", "record_start")
+        Dim stops = Sqlite.Exec(db, "select time from sensor where name = ?", "record_stop")
+        Sqlite.Close(db)
+        Assert.All(times, Sub(t) Assert.InRange(t, span(0), span(1)))
+        Assert.All(starts, Sub(t) Assert.Equal(span(0), CDbl(t), 3))
+        Assert.Equal(span(1), CDbl(stops.Single()), 3)
+        ' The alarm at 10 s becomes the state at the start; the one at 30 s lies inside.
+        Assert.Equal({span(0), TestRecording.Bus12Start + 30.0}, alarms.Select(Function(t) CDbl(t)).ToArray())
+        Dim prog As Progress = Field(f, "prog")
+        Assert.False(prog.Busy())
+    End Sub
+
+    <Fact>
+    Public Sub EachCameraGetsItsOwnFileNames()
+        SelectSpan()
+        Assert.True(CBool(Invoke(f, "GatherCameras", 0)))
+        Dim cameras As Collection = Field(f, "sel_cameras")
+        Dim names As New List(Of String)
+        For Each cam In cameras
+            cam.SetName("saved")
+            cam.SetPath("/out")
+            names.Add(cam.GetVideoPath() & " " & cam.GetSMIPath() & " " & cam.GetDBPath() & " " & cam.IsSelected())
+        Next
+        Assert.Equal({"/out\saved-00.avi /out\saved-00.smi /out\saved-00.db True",
+                      "/out\saved-01.avi /out\saved-01.smi /out\saved-00.db False"}, names)
+    End Sub
+
+    <Fact>
+    Public Sub EmailedClipLeavesItsMessageAndAttachmentsInTheOutbox()
+        SelectSpan()
+        f.menu_clip_email.PerformClick()
+        Dim message = Directory.GetDirectories(outbox).Single()
+        Dim text = File.ReadAllText(Path.Combine(message, "message.txt"))
+        Assert.StartsWith("Subject: Video clip from ", text)
+        Assert.Contains("unit ""bus12""", text)
+        Dim avi = Directory.GetFiles(message, "*.avi").Single()
+        Assert.Equal(File.ReadAllBytes(bus12.path(0)), File.ReadAllBytes(avi))
+        Assert.Single(Directory.GetFiles(message, "*.db"))
+        ' The temporary files are gone once the mail is composed.
+        Assert.False(File.Exists(Path.Combine(Path.GetTempPath(), Path.GetFileName(avi))))
+    End Sub
+
+    <Fact>
+    Public Sub EmailedStillLeavesAnImageInTheOutbox()
+        f.menu_still_email.PerformClick()
+        Dim message = Directory.GetDirectories(outbox).Single()
+        Assert.Contains("Subject: Video image from", File.ReadAllText(Path.Combine(message, "message.txt")))
+        Using img = Drawing.Image.FromFile(Directory.GetFiles(message, "*.jpg").Single())
+            Assert.Equal(f.m_player.Width, img.Width)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SavedStillIsAnImageFileInTheStillFolder()
+        ' The user accepts the Save As dialog's suggestion.
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               Dim dialog = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(o) o IsNot f AndAlso o.Visible AndAlso o.AcceptButton IsNot Nothing)
+                               If dialog Is Nothing Then Return
+                               t.Stop()
+                               dialog.AcceptButton.PerformClick()
+                           End Sub
+        t.Start()
+        f.menu_still.PerformClick()
+        Dim still = Directory.GetFiles(Path.Combine(rec.Root, "still"), "bus12-20091030-1330??-00.jpg").Single()
+        Using img = Drawing.Image.FromFile(still)
+            Assert.Equal(Drawing.Imaging.ImageFormat.Jpeg, img.RawFormat)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CopyPutsTheSelectedClipsFilesOnTheClipboard()
+        f.lstFiles.Items.Cast(Of ListViewItem).First(Function(i) CInt(i.Tag) = bus12.playlist_index).Selected = True
+        Assert.True(f.menu_copy.Enabled)
+        f.menu_copy.PerformClick()
+        Dim files = CType(Clipboard.GetDataObject().GetData(DataFormats.FileDrop), String())
+        Dim expected = bus12.path_list.Concat({bus12.path_db, bus12.path_smi}).Select(Function(p) Path.GetFileName(p))
+        Assert.Equal(expected.OrderBy(Function(p) p), files.Select(Function(p) Path.GetFileName(p)).OrderBy(Function(p) p))
+    End Sub
+
+End Class
