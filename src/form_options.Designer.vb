@@ -20,6 +20,8 @@ Partial Class form_options
     Friend WithEvents cmd_apply As System.Windows.Forms.Button
     Friend WithEvents cmd_ok As System.Windows.Forms.Button
     Friend WithEvents ctl_sensor_ignore As System.Windows.Forms.CheckBox
+    Friend WithEvents tab_options_video As System.Windows.Forms.TabPage
+    Friend WithEvents ctl_modriff_size_proto As System.Windows.Forms.RadioButton
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.
     'Do not modify it using the code editor.
@@ -33,6 +35,8 @@ Partial Class form_options
         Me.cmd_cancel = New System.Windows.Forms.Button
         Me.cmd_apply = New System.Windows.Forms.Button
         Me.cmd_ok = New System.Windows.Forms.Button
+        Me.tab_options_video = New System.Windows.Forms.TabPage
+        Me.ctl_modriff_size_proto = New System.Windows.Forms.RadioButton
         Me.TabControl1.SuspendLayout()
         Me.tab_options_sensors.SuspendLayout()
         Me.Panel1.SuspendLayout()
@@ -41,6 +45,7 @@ Partial Class form_options
         'TabControl1
         '
         Me.TabControl1.Controls.Add(Me.tab_options_sensors)
+        Me.TabControl1.Controls.Add(Me.tab_options_video)
         Me.TabControl1.Location = New System.Drawing.Point(8, 8)
         Me.TabControl1.Name = "TabControl1"
         Me.TabControl1.SelectedIndex = 0
@@ -83,6 +88,24 @@ Partial Class form_options
         Me.ctl_sensor_check_proto.Size = New System.Drawing.Size(180, 24)
         Me.ctl_sensor_check_proto.TabIndex = 22
         Me.ctl_sensor_check_proto.Text = "ctl_sensor_check_proto"
+        '
+        'tab_options_video
+        '
+        Me.tab_options_video.Controls.Add(Me.ctl_modriff_size_proto)
+        Me.tab_options_video.Location = New System.Drawing.Point(4, 22)
+        Me.tab_options_video.Name = "tab_options_video"
+        Me.tab_options_video.Size = New System.Drawing.Size(327, 296)
+        Me.tab_options_video.TabIndex = 2
+        Me.tab_options_video.Text = "Video"
+        '
+        'ctl_modriff_size_proto
+        '
+        Me.ctl_modriff_size_proto.Location = New System.Drawing.Point(16, 16)
+        Me.ctl_modriff_size_proto.Name = "ctl_modriff_size_proto"
+        Me.ctl_modriff_size_proto.Size = New System.Drawing.Size(180, 24)
+        Me.ctl_modriff_size_proto.TabIndex = 0
+        Me.ctl_modriff_size_proto.Text = "ctl_modriff_size_proto"
+        Me.ctl_modriff_size_proto.Visible = False
         '
         'Panel1
         '

@@ -12,6 +12,25 @@ Public Class form_options
     Public Sub New(ByVal main_form As main_form)
         Me.main_form = main_form
         InitializeComponent()
+
+        ' One check box per sensor of sensor_template, built from the hidden prototype and stacked
+        ' below it.
+        Dim i As Integer
+        Dim offset As Integer = ctl_sensor_check_proto.Size.Height
+        ReDim ctl_sensor_check(main_form.sensor_template.Length - 1)
+        For i = 0 To UBound(ctl_sensor_check)
+            ctl_sensor_check(i) = New CheckBox
+            ctl_sensor_check(i).Size = ctl_sensor_check_proto.Size
+            ctl_sensor_check(i).Location = New Point(ctl_sensor_check_proto.Location.X, ctl_sensor_check_proto.Location.Y + offset * i)
+            ctl_sensor_check(i).ImageAlign = ctl_sensor_check_proto.ImageAlign
+            ctl_sensor_check(i).Image = main_form.imgSensor.Images(main_form.sensor_template(i).icon)
+            ctl_sensor_check(i).Text = main_form.sensor_template(i).label
+            ctl_sensor_check(i).Checked = main_form.sensor_template(i).display_bar <> 0
+            ctl_sensor_check(i).Parent = ctl_sensor_check_proto.Parent
+            AddHandler ctl_sensor_check(i).CheckedChanged, AddressOf onchanged_dirty
+        Next
+        ctl_sensor_check_proto.Hide()
+        AddHandler ctl_sensor_ignore.CheckedChanged, AddressOf onchanged_dirty
     End Sub
 
     Private Sub cmd_ok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd_ok.Click
@@ -83,7 +102,7 @@ Public Class form_options
 
     End Sub
 
-    Private Sub tab_options_video_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tab_options_video_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tab_options_video.Click
 
     End Sub
 
@@ -95,12 +114,30 @@ Public Class form_options
 
     End Sub
 
-    Private Sub form_options_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub form_options_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim fname As String, s As String
         ctl_sensor_ignore.Checked = main_form.sensor_ignore
 
         fname = IO.Path.Combine(GetSysDir(), "dbuzz601.ini")
         s = GetIni("DECODE", "Frames", "", fname)
+
+        ' The frame sizes are a comma-separated list; one radio button each, from the prototype.
+        If main_form.product_flag("codec-601") Then
+            Dim sizes() As String = s.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+            If sizes.Length > 0 Then ReDim ctl_modriff_size(sizes.Length - 1)
+            For i As Integer = 0 To sizes.Length - 1
+                ctl_modriff_size(i) = New RadioButton
+                ctl_modriff_size(i).Size = ctl_modriff_size_proto.Size
+                ctl_modriff_size(i).Location = New Point(ctl_modriff_size_proto.Location.X, ctl_modriff_size_proto.Location.Y + ctl_modriff_size_proto.Size.Height * i)
+                ctl_modriff_size(i).Text = sizes(i).Trim()
+                ctl_modriff_size(i).Tag = sizes(i).Trim()
+                ctl_modriff_size(i).Checked = (CInt(sizes(i)) = main_form.modriff_size)
+                ctl_modriff_size(i).Parent = ctl_modriff_size_proto.Parent
+                AddHandler ctl_modriff_size(i).CheckedChanged, AddressOf onchanged_dirty
+            Next
+        Else
+            TabControl1.TabPages.Remove(tab_options_video)
+        End If
 
         ' Reset after loading values, so filling the controls does not count as a user edit.
         file_dirty(False)
@@ -111,7 +148,7 @@ Public Class form_options
 
     End Sub
 
-    Private Sub ctl_modriff_size_proto_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ctl_modriff_size_proto_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ctl_modriff_size_proto.CheckedChanged
 
     End Sub
 

@@ -246,7 +246,12 @@ Partial Class main_form
         Process1.StartInfo = New ProcessStartInfo(url)
         Process1.StartInfo.UseShellExecute = True
         Process1.EnableRaisingEvents = False
-        Process1.Start()
+        Try
+            Process1.Start()
+        Catch ex As System.ComponentModel.Win32Exception When Environment.OSVersion.Platform = PlatformID.Unix
+            ' Mono's shell execute does not hand a URL on to the desktop; xdg-open does.
+            Process.Start("xdg-open", """" & url & """")
+        End Try
     End Sub 'open_url
 
 

@@ -26,6 +26,19 @@ Public Module TestSupport
         Next
     End Sub
 
+    ''' <summary>Runs act on the first modal dialog of type T that opens, as a user would.</summary>
+    Public Sub WhenShown(Of T As Form)(ByVal act As Action(Of T))
+        Dim before = Application.OpenForms.OfType(Of T)().ToList()
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   Dim dialog = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(d) d.Visible AndAlso Not before.Contains(d))
+                                   If dialog Is Nothing Then Return
+                                   timer.Stop()
+                                   act(dialog)
+                               End Sub
+        timer.Start()
+    End Sub
+
     ''' <summary>A member of the form, private or not.</summary>
     Public Function Field(ByVal o As Object, ByVal name As String) As Object
         Return o.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(o)
