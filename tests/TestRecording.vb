@@ -13,7 +13,7 @@ Public Class TestRecording
     Public Const Bus7Start As Long = 1256976000
     Public Const Bus12Offset As Long = 3600
 
-    Public Sub New()
+    Public Sub New(Optional ByVal withGps As Boolean = True)
         Root = Path.Combine(Path.GetTempPath(), "zalratix-rec-" & Guid.NewGuid().ToString("N"))
         For Each d In {"video", "clips", "config", "clip", "still"}
             Directory.CreateDirectory(Path.Combine(Root, d))
@@ -22,11 +22,11 @@ Public Class TestRecording
         WriteAvi(Path.Combine(video, "bus12-20091030-123000-00.avi"), 1500)
         WriteAvi(Path.Combine(video, "bus12-20091030-123000-01.avi"), 1500)
         File.WriteAllText(Path.Combine(video, "bus12-20091030-123000-00.smi"), "<SAMI></SAMI>")
-        WriteDb(Path.Combine(video, "bus12-20091030-123000-00.db"), Bus12Start, 60, Bus12Offset, {
+        WriteDb(Path.Combine(video, "bus12-20091030-123000-00.db"), Bus12Start, 60, Bus12Offset, withGps, {
             {10, "3", 1}, {20, "3", 0}, {30, "3", 1}, {40, "5", 1}})
         WriteAvi(Path.Combine(video, "bus7-20091031-080000-00.avi"), 750)
         File.WriteAllText(Path.Combine(video, "bus7-20091031-080000-00.smi"), "<SAMI></SAMI>")
-        WriteDb(Path.Combine(video, "bus7-20091031-080000-00.db"), Bus7Start, 30, 0, {{5, "7", 1}})
+        WriteDb(Path.Combine(video, "bus7-20091031-080000-00.db"), Bus7Start, 30, 0, withGps, {{5, "7", 1}})
         WriteAvi(Path.Combine(Root, "clips", "1_20091030-130000_a123n1_bus12.avi"), 250)
         File.WriteAllText(Path.Combine(Root, "config", "unit.gsxcfg"),
             "<?xml version=""1.0""?><zalreto_config><busid>bus12</busid><pulses_per_mile>4000</pulses_per_mile></zalreto_config>")
@@ -45,8 +45,9 @@ Public Class TestRecording
     End Sub
 
     ''' <summary>record_start/stop, the time zone, and rows (seconds after start, name, value) with
-    ''' the pin taken from the name; speed and GPS rows every 10 s.</summary>
-    Public Shared Sub WriteDb(ByVal file As String, ByVal t0 As Long, ByVal secs As Long, ByVal tz As Long, ByVal rows As Object(,))
+    ''' the pin taken from the name; speed rows, and GPS rows with withGps, every 10 s: the latitude
+    ''' goes from 49'16.700N to 49'17.300N in 60 s at 123'07.300W.</summary>
+    Public Shared Sub WriteDb(ByVal file As String, ByVal t0 As Long, ByVal secs As Long, ByVal tz As Long, ByVal withGps As Boolean, ByVal rows As Object(,))
         Dim db = Sqlite.Open(file)
         Sqlite.Exec(db, "create table version(major integer, minor integer)")
         Sqlite.Exec(db, "create table sensor(time long, name varchar(20), label varchar(20), value float, pin int)")
@@ -62,7 +63,7 @@ Public Class TestRecording
         Next
         For s = 0 To secs Step 10
             Sqlite.Exec(db, ins, t0 + s, "speed_mph", "speed_mph", 30 + s / 2, 0)
-            Sqlite.Exec(db, ins, t0 + s, "gps", "gps", String.Format("49'{0:00.000}N 123'07.300W", 16.7 + s / 100), 0)
+            If withGps Then Sqlite.Exec(db, ins, t0 + s, "gps", "gps", String.Format("49'{0:00.000}N 123'07.300W", 16.7 + s / 100), 0)
         Next
         Sqlite.Close(db)
     End Sub
