@@ -103,6 +103,7 @@ Partial Class gsxconfig
         Me.label_intVmin = New System.Windows.Forms.Label
         Me.ctl_intVmin = New System.Windows.Forms.TrackBar
         Me.tab_motion = New System.Windows.Forms.TabPage
+        Me.MotionGrid1 = New zalratix.MotionGrid
         Me.lbl_record_motion_delay = New System.Windows.Forms.Label
         Me.ctl_record_motion_delay = New System.Windows.Forms.ComboBox
         Me.tab_network = New System.Windows.Forms.TabPage
@@ -1152,6 +1153,7 @@ Partial Class gsxconfig
         '
         'tab_motion
         '
+        Me.tab_motion.Controls.Add(Me.MotionGrid1)
         Me.tab_motion.Controls.Add(Me.lbl_record_motion_delay)
         Me.tab_motion.Controls.Add(Me.ctl_record_motion_delay)
         Me.tab_motion.Location = New System.Drawing.Point(4, 22)
@@ -1160,6 +1162,13 @@ Partial Class gsxconfig
         Me.tab_motion.TabIndex = 6
         Me.tab_motion.Tag = "!product-gsx,!product-viperfish"
         Me.tab_motion.Text = "Motion"
+        '
+        'MotionGrid1
+        '
+        Me.MotionGrid1.Location = New System.Drawing.Point(40, 48)
+        Me.MotionGrid1.Name = "MotionGrid1"
+        Me.MotionGrid1.Size = New System.Drawing.Size(200, 150)
+        Me.MotionGrid1.TabIndex = 17
         '
         'lbl_record_motion_delay
         '
@@ -1270,6 +1279,7 @@ Partial Class gsxconfig
         Me.Controls.Add(Me.TabControl1)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
+        Me.Menu = Me.MainMenu1
         Me.MinimizeBox = False
         Me.Name = "gsxconfig"
         Me.ShowInTaskbar = False

@@ -85,9 +85,9 @@ Partial Public Class gsxconfig
 			path = Me.file_path
 		End If
 
-		' The path, or file_path when path is empty, must contain a backslash. Everything before
+		' The path, or file_path when path is empty, must contain a separator. Everything before
 		' the last one becomes the dialog's starting folder.
-		file_path = path.Substring(0, path.LastIndexOf("\"))
+		file_path = path.Substring(0, path.LastIndexOf(System.IO.Path.DirectorySeparatorChar))
 		' setup
 		file_dlg.ValidateNames = True
 		' The built-in overwrite prompt is off because the attribute checks below ask their own
@@ -240,19 +240,20 @@ Partial Public Class gsxconfig
 		path_set("")
 	End Sub
 
-	Private Sub Form_Unload(ByVal Cancel As Integer)
+	Private Sub Form_Unload(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 		Dim result As Integer
 
 		If file_is_dirty Then
 			result = MsgBox("You have changed this configuration" + vbNewLine + "Do you want to save your changes?", vbYesNoCancel, "Save Configuration")
 			Select Case result
 				Case vbYes
-					Cancel = CType(file_save(), Integer)
+					' The window stays open when the save does not happen.
+					e.Cancel = Not file_save()
 				Case vbNo
 					' carry on and kill the window
-					Cancel = 0
+					e.Cancel = False
 				Case vbCancel
-					Cancel = -1
+					e.Cancel = True
 			End Select
 		End If
 	End Sub

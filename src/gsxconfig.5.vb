@@ -121,7 +121,8 @@ Partial Public Class gsxconfig
         End If
 
         ' With no previous selection, pick the entry whose value is "0". Every list ends with that
-        ' entry, so the highest rate is chosen.
+        ' entry, so the highest rate is chosen. An empty list has nothing to select.
+        If Me.ctl_record_fps.Items.Count = 0 Then Exit Sub
         If selected < 0 Then ' no selection
             Dim bestIndex As Integer = 0
             For i As Integer = 0 To Me.ctl_record_fps.Items.Count - 1

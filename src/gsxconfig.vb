@@ -70,6 +70,7 @@ Partial Public Class gsxconfig
             AddHandler ctl_sensor_camera(i).GotFocus, AddressOf ctl_sensor_camera_proto_GotFocus
             AddHandler ctl_sensor_camera(i).TextChanged, AddressOf onchanged_dirty
         Next
+        Form_Load()
     End Sub
 
     'Form overrides dispose to clean up the component list.

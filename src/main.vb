@@ -201,7 +201,7 @@ Module xml_util
                     If (add_missing) Then
                         ctl.Items.Add(New LabelValue(val, val))
                         ctl.SelectedIndex = ctl.Items.Count - 1
-                    Else
+                    ElseIf ctl.Items.Count > 0 Then
                         ctl.SelectedIndex = 0
                     End If
                 End If

@@ -44,7 +44,7 @@ Public Class OpenRecordingTests
         Dim sensors = f.lstSensor.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(3).Text & "@" & i.SubItems(2).Text).ToArray()
         Assert.Equal({"3@bus12", "3@bus12", "5@bus12", "7@bus7"}, sensors.OrderBy(Function(s) s).ToArray())
 
-        Assert.Equal({"unit"}, f.lstConfig.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
+        Assert.Equal({"bus12"}, f.lstConfig.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
         Assert.NotNull(f.graph_panel.ImageBG)
         Assert.True(f.graph_panel.ImageBG.Width >= f.graph_panel.Width)
     End Sub

@@ -32,6 +32,8 @@ Public Class PlayTests
     Public Sub SelectingAClipPlaysItAndTheTitleAndSelectionFollowThePlayer()
         Dim bus7 = ClipOf("bus7")
         f.lstFiles.Items.Cast(Of ListViewItem).First(Function(i) CInt(i.Tag) = bus7.playlist_index).Selected = True
+        ' Mono may raise the list's SelectedIndexChanged later than a click does; hand it on now.
+        Invoke(f, "lstFiles_SelectedIndexChanged", f.lstFiles, EventArgs.Empty)
         Assert.Equal(CInt(bus7.playlist_index), f.m_player.GetPlayListIndex())
         Assert.Same(bus7, f.clip_current())
         Assert.Equal("Zalratix Viewer - " & bus7.path(-1), f.Text)
@@ -80,11 +82,9 @@ Public Class PlayTests
 
     <Fact>
     Public Sub SelectingASensorEventSeeksToIt()
-        f.TabControl1.SelectedTab = f.TabPage3
-        Pump()
         Dim item = f.lstSensor.Items.Cast(Of ListViewItem).First(Function(i) i.SubItems(3).Text = "5")
         item.Selected = True
-        Pump()
+        Invoke(f, "lstSensor_SelectedIndexChanged", f.lstSensor, EventArgs.Empty)
         Dim c = ClipOf("bus12")
         Assert.Equal(CInt(c.playlist_index), f.m_player.GetPlayListIndex())
         Assert.InRange(f.m_player.GetPlayTime(), 40, 41)

@@ -120,6 +120,7 @@ Public Class SaveTests
     <Fact>
     Public Sub CopyPutsTheSelectedClipsFilesOnTheClipboard()
         f.lstFiles.Items.Cast(Of ListViewItem).First(Function(i) CInt(i.Tag) = bus12.playlist_index).Selected = True
+        Invoke(f, "lstFiles_SelectedIndexChanged", f.lstFiles, EventArgs.Empty)
         Assert.True(f.menu_copy.Enabled)
         f.menu_copy.PerformClick()
         Dim files = CType(Clipboard.GetDataObject().GetData(DataFormats.FileDrop), String())

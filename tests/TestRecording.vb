@@ -28,8 +28,10 @@ Public Class TestRecording
         File.WriteAllText(Path.Combine(video, "bus7-20091031-080000-00.smi"), "<SAMI></SAMI>")
         WriteDb(Path.Combine(video, "bus7-20091031-080000-00.db"), Bus7Start, 30, 0, withGps, {{5, "7", 1}})
         WriteAvi(Path.Combine(Root, "clips", "1_20091030-130000_a123n1_bus12.avi"), 250)
-        File.WriteAllText(Path.Combine(Root, "config", "unit.gsxcfg"),
-            "<?xml version=""1.0""?><zalreto_config><busid>bus12</busid><pulses_per_mile>4000</pulses_per_mile></zalreto_config>")
+        File.WriteAllText(Path.Combine(Root, "config", "bus12.gsxcfg"),
+            "<?xml version=""1.0""?><zalreto_config><busid>bus12</busid><pulses_per_mile>4000</pulses_per_mile>" &
+            "<timezone_list>US/Pacific</timezone_list><timezone_list>US/Eastern</timezone_list><timezone>US/Pacific</timezone>" &
+            "<motion_grid>1</motion_grid></zalreto_config>")
     End Sub
 
     ''' <summary>A RIFF AVI header with its main header (avih) at 25 frames a second.</summary>
