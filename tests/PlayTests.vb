@@ -82,6 +82,8 @@ Public Class PlayTests
 
     <Fact>
     Public Sub SelectingASensorEventSeeksToIt()
+        f.TabControl1.SelectedTab = f.TabPage3
+        Pump()
         Dim item = f.lstSensor.Items.Cast(Of ListViewItem).First(Function(i) i.SubItems(3).Text = "5")
         item.Selected = True
         Invoke(f, "lstSensor_SelectedIndexChanged", f.lstSensor, EventArgs.Empty)
