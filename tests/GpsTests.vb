@@ -40,7 +40,7 @@ Public Class GpsTests
             Assert.Contains("zoom: 11,", Page(f))
 
             ' Each clip with GPS rows has its route, encoded for the page.
-            Dim bus12 As VideoClip = CType(Field(f, "bus_clips"), Collection)("bus12").clips(1)
+            Dim bus12 = VideoClipOf(f, "bus12")
             Dim route As PolyLine = bus12.m_polyLines(1)
             Dim points = Decode(route.GetEncodedPoints())
             Assert.Equal({south, west}, points.First(), New RoundedComparer())

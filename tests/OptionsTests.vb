@@ -9,11 +9,7 @@ Public Class OptionsTests
 
     Public Sub New()
         f.file_open({rec.Root})
-        For Each b As BusVideos In Field(f, "bus_clips")
-            For Each c As VideoClip In b.clips
-                If c.busid = "bus12" AndAlso c.path_smi <> "" Then bus12 = c
-            Next
-        Next
+        bus12 = VideoClipOf(f, "bus12")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -15,22 +15,13 @@ Public Class PlayTests
         rec.Delete()
     End Sub
 
-    Private Function ClipOf(ByVal busid As String) As VideoClip
-        For Each b As BusVideos In Field(f, "bus_clips")
-            For Each c As VideoClip In b.clips
-                If c.busid = busid AndAlso c.path_smi <> "" Then Return c
-            Next
-        Next
-        Return Nothing
-    End Function
-
     Private Sub Mouse(ByVal name As String, ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
         Invoke(f, name, f.graph_panel, New MouseEventArgs(button, 1, x, y, 0))
     End Sub
 
     <Fact>
     Public Sub SelectingAClipPlaysItAndTheTitleAndSelectionFollowThePlayer()
-        Dim bus7 = ClipOf("bus7")
+        Dim bus7 = VideoClipOf(f, "bus7")
         f.lstFiles.Items.Cast(Of ListViewItem).First(Function(i) CInt(i.Tag) = bus7.playlist_index).Selected = True
         ' Mono may raise the list's SelectedIndexChanged later than a click does; hand it on now.
         Invoke(f, "lstFiles_SelectedIndexChanged", f.lstFiles, EventArgs.Empty)
@@ -39,7 +30,7 @@ Public Class PlayTests
         Assert.Equal("Zalratix Viewer - " & bus7.path(-1), f.Text)
 
         ' The player moves on to another clip: clip_current follows it in the title and the list.
-        Dim bus12 = ClipOf("bus12")
+        Dim bus12 = VideoClipOf(f, "bus12")
         f.m_player.SetPlayListIndex(CInt(bus12.playlist_index))
         f.m_player.SetPlayTime(12)
         Dim c = f.clip_current()
@@ -51,7 +42,7 @@ Public Class PlayTests
 
     <Fact>
     Public Sub GraphMapsXToTimeForSeekDragAndStatus()
-        Dim c = ClipOf("bus12")
+        Dim c = VideoClipOf(f, "bus12")
         Assert.True(c.x1 > c.x0)
         Dim y = CInt((c.y0 + c.y1) / 2)
         Dim quarter = CInt(c.x0 + (c.x1 - c.x0) / 4)
@@ -87,7 +78,7 @@ Public Class PlayTests
         Dim item = f.lstSensor.Items.Cast(Of ListViewItem).First(Function(i) i.SubItems(3).Text = "5")
         item.Selected = True
         Invoke(f, "lstSensor_SelectedIndexChanged", f.lstSensor, EventArgs.Empty)
-        Dim c = ClipOf("bus12")
+        Dim c = VideoClipOf(f, "bus12")
         Assert.Equal(CInt(c.playlist_index), f.m_player.GetPlayListIndex())
         Assert.InRange(f.m_player.GetPlayTime(), 40, 41)
     End Sub

@@ -39,6 +39,16 @@ Public Module TestSupport
         timer.Start()
     End Sub
 
+    ''' <summary>The loaded clip of video\ (the one with an .smi) of this bus.</summary>
+    Public Function VideoClipOf(ByVal f As main_form, ByVal busid As String) As VideoClip
+        For Each b As BusVideos In Field(f, "bus_clips")
+            For Each c As VideoClip In b.clips
+                If c.busid = busid AndAlso c.path_smi <> "" Then Return c
+            Next
+        Next
+        Return Nothing
+    End Function
+
     ''' <summary>A member of the form, private or not.</summary>
     Public Function Field(ByVal o As Object, ByVal name As String) As Object
         Return o.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(o)
