@@ -1,20 +1,12 @@
 Imports System.Xml
 
 Public Class ConfigEditorTests
-    Implements IDisposable
+    Inherits RecordingFixture
 
-    Private ReadOnly rec As New TestRecording()
-    Private ReadOnly f As main_form = StartMainForm()
     Private ReadOnly cfg As String
 
     Public Sub New()
-        f.file_open({rec.Root})
         cfg = Path.Combine(rec.Root, "config", "bus12.gsxcfg")
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        f.Close()
-        rec.Delete()
     End Sub
 
     ''' <summary>The user accepts the next Save As dialog's suggestion.</summary>

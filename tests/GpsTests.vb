@@ -27,10 +27,8 @@ Public Class GpsTests
 
     <Fact>
     Public Sub ShowMapBuildsTheMapPageOnTheRecordingsGpsAndHideMapHidesIt()
-        Dim rec As New TestRecording()
-        Dim f = StartMainForm()
-        Try
-            f.file_open({rec.Root})
+        Using fixture As New RecordingFixture()
+            Dim f = fixture.f
             f.menu_view_gps_mapping_show.PerformClick()
             Dim gps As form_gps = Field(f, "m_form_gps")
             Assert.True(gps.Visible)
@@ -50,35 +48,25 @@ Public Class GpsTests
             Assert.Equal("Hide Map", f.menu_view_gps_mapping_show.Text)
             f.menu_view_gps_mapping_show.PerformClick()
             Assert.False(gps.Visible)
-        Finally
-            f.Close()
-            rec.Delete()
-        End Try
+        End Using
     End Sub
 
     <Fact>
     Public Sub ShowMapWithoutGpsBuildsTheNoDataPage()
-        Dim rec As New TestRecording(withGps:=False)
-        Dim f = StartMainForm()
-        Try
-            f.file_open({rec.Root})
+        Using fixture As New RecordingFixture(withGps:=False)
+            Dim f = fixture.f
             f.menu_view_gps_mapping_show.PerformClick()
             Dim gps As form_gps = Field(f, "m_form_gps")
             Assert.True(gps.IsNoData())
             Assert.Contains("/html/No_GPS_Data.png", Page(f))
             Assert.True(File.Exists(Path.Combine(f.exe_path, "html", "No_GPS_Data.png")))
-        Finally
-            f.Close()
-            rec.Delete()
-        End Try
+        End Using
     End Sub
 
     <Fact>
     Public Sub VehicleLocatorAndRouteSwitchTheirCaptionsAndAreKeptForTheNextStart()
-        Dim rec As New TestRecording()
-        Dim f = StartMainForm()
-        Try
-            f.file_open({rec.Root})
+        Using fixture As New RecordingFixture()
+            Dim f = fixture.f
             f.menu_view_vehicle_locator.PerformClick()
             f.menu_view_vehicle_route.PerformClick()
             Assert.Equal("Hide Vehicle Locator", f.menu_view_vehicle_locator.Text)
@@ -91,10 +79,7 @@ Public Class GpsTests
             f.menu_view_vehicle_route.PerformClick()
             Assert.Equal("Show Vehicle Route", f.menu_view_vehicle_route.Text)
             Assert.False(f.m_bShowVehicleRoute)
-        Finally
-            f.Close()
-            rec.Delete()
-        End Try
+        End Using
     End Sub
 
     Private Class RoundedComparer

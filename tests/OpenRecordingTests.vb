@@ -1,12 +1,8 @@
 Public Class OpenRecordingTests
-    Implements IDisposable
+    Inherits RecordingFixture
 
-    Private ReadOnly rec As New TestRecording()
-    Private ReadOnly f As main_form = StartMainForm()
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        f.Close()
-        rec.Delete()
+    Public Sub New()
+        MyBase.New(open:=False)
     End Sub
 
     Private Function Errors() As String

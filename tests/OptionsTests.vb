@@ -1,20 +1,12 @@
 Imports Microsoft.Win32
 
 Public Class OptionsTests
-    Implements IDisposable
+    Inherits RecordingFixture
 
-    Private ReadOnly rec As New TestRecording()
-    Private ReadOnly f As main_form = StartMainForm()
     Private ReadOnly bus12 As VideoClip
 
     Public Sub New()
-        f.file_open({rec.Root})
         bus12 = VideoClipOf(f, "bus12")
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        f.Close()
-        rec.Delete()
     End Sub
 
     ''' <summary>Whether the graph shows a sensor icon at this many seconds into bus12's clip.</summary>

@@ -1,18 +1,10 @@
 Public Class PlayTests
-    Implements IDisposable
+    Inherits RecordingFixture
 
-    Private ReadOnly rec As New TestRecording()
-    Private ReadOnly f As main_form = StartMainForm()
 
     Public Sub New()
-        f.file_open({rec.Root})
         ' The tests call clip_current themselves, as Timer1's repaint does.
         f.Timer1.Stop()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        f.Close()
-        rec.Delete()
     End Sub
 
     Private Sub Mouse(ByVal name As String, ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)

@@ -1,20 +1,13 @@
 Public Class SaveTests
-    Implements IDisposable
+    Inherits RecordingFixture
 
-    Private ReadOnly rec As New TestRecording()
-    Private ReadOnly outbox As String = Path.Combine(rec.Root, "outbox")
-    Private ReadOnly f As main_form = StartMainForm()
+    Private ReadOnly outbox As String
     Private ReadOnly bus12 As VideoClip
 
     Public Sub New()
+        outbox = Path.Combine(rec.Root, "outbox")
         Environment.SetEnvironmentVariable("ZALRATIX_OUTBOX", outbox)
-        f.file_open({rec.Root})
         bus12 = VideoClipOf(f, "bus12")
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        f.Close()
-        rec.Delete()
     End Sub
 
     ''' <summary>Drags on bus12's band from 10 s to 35 s into the clip; returns the selection.</summary>

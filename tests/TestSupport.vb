@@ -6,6 +6,28 @@ Imports System.Reflection
 ''' Starts the real main window as Sub Main does and reaches its members the way the program's
 ''' own code does.
 ''' </summary>
+''' <summary>
+''' A shown main window, with a new test recording opened in it unless open is False; both go
+''' when the test is disposed.
+''' </summary>
+Public Class RecordingFixture
+    Implements IDisposable
+
+    Public ReadOnly rec As TestRecording
+    Public ReadOnly f As main_form
+
+    Public Sub New(Optional ByVal open As Boolean = True, Optional ByVal withGps As Boolean = True)
+        rec = New TestRecording(withGps)
+        f = StartMainForm()
+        If open Then f.file_open({rec.Root})
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        f.Close()
+        rec.Delete()
+    End Sub
+End Class
+
 Public Module TestSupport
 
     ''' <summary>A new main window, shown; the settings are cleared first unless keepSettings.
