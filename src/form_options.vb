@@ -126,12 +126,13 @@ Public Class form_options
             Dim sizes() As String = s.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
             If sizes.Length > 0 Then ReDim ctl_modriff_size(sizes.Length - 1)
             For i As Integer = 0 To sizes.Length - 1
+                Dim size As String = sizes(i).Trim()
                 ctl_modriff_size(i) = New RadioButton
                 ctl_modriff_size(i).Size = ctl_modriff_size_proto.Size
                 ctl_modriff_size(i).Location = New Point(ctl_modriff_size_proto.Location.X, ctl_modriff_size_proto.Location.Y + ctl_modriff_size_proto.Size.Height * i)
-                ctl_modriff_size(i).Text = sizes(i).Trim()
-                ctl_modriff_size(i).Tag = sizes(i).Trim()
-                ctl_modriff_size(i).Checked = (CInt(sizes(i)) = main_form.modriff_size)
+                ctl_modriff_size(i).Text = size
+                ctl_modriff_size(i).Tag = size
+                ctl_modriff_size(i).Checked = (CInt(size) = main_form.modriff_size)
                 ctl_modriff_size(i).Parent = ctl_modriff_size_proto.Parent
                 AddHandler ctl_modriff_size(i).CheckedChanged, AddressOf onchanged_dirty
             Next

@@ -46,7 +46,7 @@ static int folder_exists(const char *dir)
 int GetSaveFileNameA(OPENFILENAMEA *ofn)
 {
     char path[4096];
-    const char *name, *dir;
+    const char *name, *dir, *base;
     int n;
     if (!ofn || ofn->lStructSize != (int)sizeof *ofn) {
         extended_error = 1; /* CDERR_STRUCTSIZE */
@@ -60,14 +60,15 @@ int GetSaveFileNameA(OPENFILENAMEA *ofn)
         n = snprintf(path, sizeof path, "%s", name);
     else
         n = snprintf(path, sizeof path, "%s/%s", dir, name);
-    if (ofn->lpstrDefExt && *ofn->lpstrDefExt && !strchr(strrchr(path, '/') ? strrchr(path, '/') : path, '.'))
-        n = snprintf(path + n, sizeof path - (size_t)n, ".%s", ofn->lpstrDefExt) + n;
+    base = strrchr(path, '/') ? strrchr(path, '/') + 1 : path;
+    if (ofn->lpstrDefExt && *ofn->lpstrDefExt && !strchr(base, '.'))
+        n += snprintf(path + n, sizeof path - (size_t)n, ".%s", ofn->lpstrDefExt);
     if (n >= ofn->nMaxFile) {
         extended_error = 0x3003; /* FNERR_BUFFERTOOSMALL */
         return 0;
     }
     strcpy(ofn->lpstrFile, path);
-    ofn->nFileOffset = (short)(strrchr(path, '/') ? strrchr(path, '/') - path + 1 : 0);
+    ofn->nFileOffset = (short)(base - path);
     return 1;
 }
 

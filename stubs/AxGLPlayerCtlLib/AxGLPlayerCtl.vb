@@ -44,6 +44,7 @@ Namespace AxGLPlayerCtlLib
 
         ' Each clip is its list of files; PlayListAppend("") closes the clip being built.
         Private m_clips As New List(Of List(Of String))
+        Private m_durations As New List(Of Double)  ' read from each clip's AVI headers once
         Private m_open As List(Of String)
         Private m_index As Integer = -1
         Private m_pause As Integer = 1
@@ -84,6 +85,7 @@ Namespace AxGLPlayerCtlLib
 
         Public Sub PlayListClear()
             m_clips.Clear()
+            m_durations.Clear()
             m_open = Nothing
             m_index = -1
             SetClock(0)
@@ -91,7 +93,10 @@ Namespace AxGLPlayerCtlLib
 
         Public Sub PlayListAppend(ByVal path As String)
             If path = "" Then
-                If m_open IsNot Nothing Then m_clips.Add(m_open)
+                If m_open IsNot Nothing Then
+                    m_clips.Add(m_open)
+                    m_durations.Add(m_open.Max(Function(f) AviSeconds(f)))
+                End If
                 m_open = Nothing
             Else
                 If m_open Is Nothing Then m_open = New List(Of String)
@@ -102,12 +107,8 @@ Namespace AxGLPlayerCtlLib
         ''' <summary>Seconds of clip index: frames times microseconds per frame from the longest
         ''' AVI main header among its files; 0 when none can be read.</summary>
         Public Function GetPlayListIndexDuration(ByVal index As Integer) As Double
-            Dim d As Double = 0
-            If index < 0 Or index >= m_clips.Count Then Return 0
-            For Each f As String In m_clips(index)
-                d = Math.Max(d, AviSeconds(f))
-            Next
-            Return d
+            If index < 0 Or index >= m_durations.Count Then Return 0
+            Return m_durations(index)
         End Function
 
         Private Shared Function AviSeconds(ByVal path As String) As Double
