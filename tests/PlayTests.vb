@@ -14,6 +14,8 @@ Public Class PlayTests
     <Fact>
     Public Sub SelectingAClipPlaysItAndTheTitleAndSelectionFollowThePlayer()
         Dim bus7 = VideoClipOf(f, "bus7")
+        ' A click selects that row alone; a repaint may have selected the playing clip's row already.
+        f.lstFiles.SelectedItems.Clear()
         f.lstFiles.Items.Cast(Of ListViewItem).First(Function(i) CInt(i.Tag) = bus7.playlist_index).Selected = True
         ' Mono may raise the list's SelectedIndexChanged later than a click does; hand it on now.
         Invoke(f, "lstFiles_SelectedIndexChanged", f.lstFiles, EventArgs.Empty)

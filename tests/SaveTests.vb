@@ -108,6 +108,7 @@ Public Class SaveTests
 
     <Fact>
     Public Sub CopyPutsTheSelectedClipsFilesOnTheClipboard()
+        f.lstFiles.SelectedItems.Clear()
         f.lstFiles.Items.Cast(Of ListViewItem).First(Function(i) CInt(i.Tag) = bus12.playlist_index).Selected = True
         Invoke(f, "lstFiles_SelectedIndexChanged", f.lstFiles, EventArgs.Empty)
         Assert.True(f.menu_copy.Enabled)
