@@ -105,7 +105,7 @@ Public Class OptionsTests
         Assert.True(f.mnu_support.Visible)
         f.mnu_support.PerformClick()
         For i = 1 To 100
-            If File.Exists(opened) Then Exit For
+            If File.Exists(opened) AndAlso File.ReadAllText(opened) <> "" Then Exit For
             Threading.Thread.Sleep(50)
         Next
         Assert.Equal("https://www.example.com/support", File.ReadAllText(opened).Trim())

@@ -3,10 +3,6 @@ Imports System.Reflection
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Starts the real main window as Sub Main does and reaches its members the way the program's
-''' own code does.
-''' </summary>
-''' <summary>
 ''' A shown main window, with a new test recording opened in it unless open is False; both go
 ''' when the test is disposed.
 ''' </summary>
@@ -28,6 +24,10 @@ Public Class RecordingFixture
     End Sub
 End Class
 
+''' <summary>
+''' Starts the real main window as Sub Main does and reaches its members the way the program's
+''' own code does.
+''' </summary>
 Public Module TestSupport
 
     ''' <summary>A new main window, shown; the settings are cleared first unless keepSettings.
