@@ -33,9 +33,10 @@ Public Class MRU
                 Dim valuename As String
                 valuecnt = 0
                 valuenames = key.GetValueNames()
+                ' The values are named by their slot, "0" to "9", so a sort puts the newest first.
+                Array.Sort(valuenames)
                 For Each valuename In valuenames
-                    ' Only the first ten registry values are loaded, in the order GetValueNames
-                    ' returns them.
+                    ' Only the first ten registry values are loaded.
                     If valuecnt > UBound(m_path_list) Then Exit For
                     m_path_list(valuecnt) = key.GetValue(valuename)
                     valuecnt += 1

@@ -70,7 +70,7 @@ Partial Public Class main_form
             If Not bDirectory Then
                 Dim sVideoDir As String = sFilename
                 Do
-                    Dim nIndexOfSlash As Integer = sVideoDir.LastIndexOf("\")
+                    Dim nIndexOfSlash As Integer = sVideoDir.LastIndexOf(Path.DirectorySeparatorChar)
                     If nIndexOfSlash <= 0 Then
                         Exit Do
                     End If

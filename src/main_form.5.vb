@@ -318,8 +318,8 @@ Partial Class main_form
 
             Dim clip_date As String = "still"
 
-            ' Exit Do, on the first clip of sel_busid whose span contains sel_t0, is the only way
-            ' out of this loop; both span ends are inclusive.
+            ' Exit Do, on the first clip of sel_busid whose span contains sel_t0, goes on with the
+            ' save; both span ends are inclusive. With no such clip nothing is saved.
             Do
                 For Each obj_bus_clips As BusVideos In bus_clips
                     If obj_bus_clips.busid = sel_busid Then
@@ -332,7 +332,8 @@ Partial Class main_form
                         Next
                     End If
                 Next
-            Loop While True
+                Exit Sub
+            Loop
             Dim aClip As VideoClip = clip_current()
             If Not aClip Is Nothing Then clip_index = aClip.current_camera()
 

@@ -74,12 +74,21 @@ Public Class OpenRecordingTests
     End Sub
 
     <Fact>
-    Public Sub RecentFilesListsTheFolderAtTheNextStartAndOpensIt()
-        f.file_open({rec.Root})
+    Public Sub AFileInsideTheRecordingOpensTheWholeRecording()
+        f.file_open({Path.Combine(rec.Root, "video", "bus7-20091031-080000-00.db")})
+        Assert.Equal(3, f.lstFiles.Items.Count)
+    End Sub
+
+    <Fact>
+    Public Sub RecentFilesListsTheNewestFirstAtTheNextStartAndOpensIt()
+        Dim opened = {Path.Combine(rec.Root, "video", "bus7-20091031-080000-00.avi"), Path.Combine(rec.Root, "video", "bus7-20091031-080000-00.db"), rec.Root}
+        For Each p In opened
+            f.file_open({p})
+        Next
         f.Close()
         Using g As main_form = StartMainForm(True)
             GetType(MenuItem).GetMethod("OnPopup", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(g.menu_recent, {EventArgs.Empty})
-            Assert.Equal(rec.Root, g.menu_recent.MenuItems(0).Text)
+            Assert.Equal(opened.Reverse(), g.menu_recent.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text))
             g.menu_recent.MenuItems(0).PerformClick()
             Assert.Equal(3, g.lstFiles.Items.Count)
         End Using

@@ -10,15 +10,20 @@ Public Class SaveTests
         bus12 = VideoClipOf(f, "bus12")
     End Sub
 
+    ''' <summary>Drags with the left button from a point of clip c0 to a point of clip c1, each
+    ''' given in seconds into its clip.</summary>
+    Private Sub Drag(ByVal c0 As VideoClip, ByVal s0 As Double, ByVal c1 As VideoClip, ByVal s1 As Double)
+        Dim at = Function(c As VideoClip, s As Double) New MouseEventArgs(MouseButtons.Left, 1,
+            CInt(c.x0 + s * (c.x1 - c.x0) / (c.t1 - c.t0)), CInt((c.y0 + c.y1) / 2), 0)
+        Invoke(f, "graph_panel_MouseDown", f.graph_panel, at(c0, s0))
+        Invoke(f, "graph_panel_MouseMove", f.graph_panel, at(c1, s1))
+        Invoke(f, "graph_panel_MouseUp", f.graph_panel, at(c1, s1))
+        Invoke(f, "menu_sel_Popup", f.menu_sel, EventArgs.Empty)
+    End Sub
+
     ''' <summary>Drags on bus12's band from 10 s to 35 s into the clip; returns the selection.</summary>
     Private Function SelectSpan() As Double()
-        Dim y = CInt((bus12.y0 + bus12.y1) / 2)
-        Dim x0 = CInt(bus12.x0 + 10 * (bus12.x1 - bus12.x0) / 60)
-        Dim x1 = CInt(bus12.x0 + 35 * (bus12.x1 - bus12.x0) / 60)
-        Invoke(f, "graph_panel_MouseDown", f.graph_panel, New MouseEventArgs(MouseButtons.Left, 1, x0, y, 0))
-        Invoke(f, "graph_panel_MouseMove", f.graph_panel, New MouseEventArgs(MouseButtons.Left, 1, x1, y, 0))
-        Invoke(f, "graph_panel_MouseUp", f.graph_panel, New MouseEventArgs(MouseButtons.Left, 1, x1, y, 0))
-        Invoke(f, "menu_sel_Popup", f.menu_sel, EventArgs.Empty)
+        Drag(bus12, 10, bus12, 35)
         Assert.True(f.menu_clip_save.Enabled)
         Return {CDbl(Field(f, "sel_t0")), CDbl(Field(f, "sel_t1"))}
     End Function
@@ -44,6 +49,25 @@ Public Class SaveTests
         Assert.Equal(span(1), CDbl(stops.Single()), 3)
         ' The alarm at 10 s becomes the state at the start; the one at 30 s lies inside.
         Assert.Equal({span(0), TestRecording.Bus12Start + 30.0}, alarms.Select(Function(t) CDbl(t)).ToArray())
+        Dim prog As Progress = Field(f, "prog")
+        Assert.False(prog.Busy())
+    End Sub
+
+    <Fact>
+    Public Sub SelectionStartingInNoClipOfItsBusSavesNothing()
+        ' From bus7's clip leftwards onto bus12's row: the start lies in no clip of bus7.
+        Drag(VideoClipOf(f, "bus7"), 15, bus12, 30)
+        Assert.True(f.menu_clip_save.Enabled)
+        Dim testThread = Threading.Thread.CurrentThread
+        Using watchdog As New Threading.Timer(Sub() testThread.Abort(), Nothing, 20000, Threading.Timeout.Infinite)
+            Try
+                f.menu_clip_save.PerformClick()
+            Catch ex As Threading.ThreadAbortException
+                Threading.Thread.ResetAbort()
+                Assert.Fail("The save never ended.")
+            End Try
+        End Using
+        Assert.Empty(Directory.GetFiles(Path.Combine(rec.Root, "clip")))
         Dim prog As Progress = Field(f, "prog")
         Assert.False(prog.Busy())
     End Sub
