@@ -549,7 +549,7 @@ Partial Public Class main_form
 
     Private Sub lstFiles_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles lstFiles.DragEnter
 
-        If e.Data.GetDataPresent(DataFormats.FileDrop) Then
+        If e.Data.GetDataPresent(DataFormats.FileDrop) And Not m_bDraggingClips Then
             e.Effect = DragDropEffects.Copy
         Else
             e.Effect = DragDropEffects.None
@@ -871,6 +871,9 @@ Partial Public Class main_form
         ShellExecute(0, "explore", gsx_dir, Nothing, Nothing, SW_SHOWDEFAULT)
     End Sub
 
+    ' True while a drag that started in the clip list runs, so that it is not dropped back on it.
+    Private m_bDraggingClips As Boolean
+
     ''' <summary>
     ''' Mouse moves fire repeatedly while the button is held. The file list is rebuilt each time,
     ''' and DoDragDrop runs its own loop until the drop ends.
@@ -891,7 +894,9 @@ Partial Public Class main_form
         End If
 
         ' OK, initiate drag and drop
+        m_bDraggingClips = True
         lstFiles.DoDragDrop(clip_data, Windows.Forms.DragDropEffects.Copy)
+        m_bDraggingClips = False
     End Sub
 
     ''' <summary>
