@@ -1,7 +1,7 @@
 ' Stand-in for the maker's ActiveX video player (AxGLPlayerCtlLib.AxGLPlayerCtl), whose interop
 ' assembly and control cannot be had here. It is a plain Control with the members and events the
 ' viewer calls: a real playlist and play clock, clip lengths read from the AVI headers, clip saving
-' by copying the source files' bytes and stills saved from its own surface. It does not decode or
+' by copying the source files' bytes (and a source .smi) and stills saved from its own surface. It does not decode or
 ' render video, and it raises no GPSRefresh, since nothing here carries live GPS.
 Imports System.ComponentModel
 Imports System.Drawing.Imaging
@@ -215,8 +215,9 @@ Namespace AxGLPlayerCtlLib
         Public Sub SaveClipEnd()
         End Sub
 
-        ''' <summary>Writes every begun file from its sources' bytes, raising SaveClipProgress with
-        ''' the overall percentage in total, then SaveClipComplete (0, or 1 on an I/O error).</summary>
+        ''' <summary>Writes every begun file from its sources' bytes, and its .smi, raising
+        ''' SaveClipProgress with the overall percentage in total, then SaveClipComplete (0, or 1 on
+        ''' an I/O error).</summary>
         Public Sub SaveClipCommit()
             Dim result As Integer = 0
             Dim done As Integer = 0
@@ -229,6 +230,13 @@ Namespace AxGLPlayerCtlLib
                             End Using
                         Next
                     End Using
+                    ' The .smi beside it is a copy of the one the play list holds before the
+                    ' first source that has one.
+                    For Each src As String In save.Value
+                        Dim clip As List(Of String) = m_clips.FirstOrDefault(Function(c) c.Contains(src))
+                        Dim smi As String = If(clip Is Nothing, Nothing, clip.Take(clip.IndexOf(src)).LastOrDefault(Function(f) f.EndsWith(".smi", StringComparison.OrdinalIgnoreCase)))
+                        If smi IsNot Nothing Then File.Copy(smi, Path.ChangeExtension(save.Key, ".smi"), True) : Exit For
+                    Next
                     done += 1
                     RaiseEvent SaveClipProgress(Me, New Events_SaveClipProgressEvent(done, CInt(100 * done / m_saves.Count)))
                 Next
