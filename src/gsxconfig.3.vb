@@ -115,8 +115,9 @@ Partial Public Class gsxconfig
 		attr = 0
 		Try
 			' A missing file leaves attr at 0, meaning no conflict. Any other error ends the
-			' function and returns False.
-			attr = GetAttr(path)
+			' function and returns False. Mono answers 0 for a plain file, so the Archive bit
+			' that Windows gives it marks that the file exists.
+			attr = GetAttr(path) Or vbArchive
 		Catch exp As System.IO.FileNotFoundException
 			attr = 0
 		Catch exp As Exception

@@ -14,6 +14,11 @@ Partial Public Class gsxconfig
         ' parent are copied below are created there.
         MyBase.New()
         InitializeComponent()
+        ' Mono takes the menu's height out of a dialog's client area again when the window of a
+        ' form without a control box is made, cutting off the button row; the designed height
+        ' is set again once the form loads.
+        Dim designed_height As Integer = ClientSize.Height
+        AddHandler Load, Sub() ClientSize = New Size(ClientSize.Width, designed_height)
 
         ' The viewer reference is stored before product_label() runs, and before any row exists.
         m_viewer = viewer

@@ -639,8 +639,9 @@ Partial Public Class main_form
             Dim Attr As Microsoft.VisualBasic.FileAttribute
             Try
                 ' A missing file counts as "nothing to overwrite". Any other error ends with
-                ' False.
-                Attr = GetAttr(file_path)  ' Get the file's attributes.
+                ' False. Mono answers 0 for a plain file, so the Archive bit that Windows gives it
+                ' marks that the file exists.
+                Attr = GetAttr(file_path) Or FileAttribute.Archive ' Get the file's attributes.
             Catch ex As System.IO.FileNotFoundException
                 Attr = 0  ' no such file
             Catch e As System.Exception
@@ -784,7 +785,8 @@ Partial Public Class main_form
                         camera.SetPath(dir)
                         Try
                             ' Any error other than a missing file propagates out of this function.
-                            Attr = GetAttr(camera.GetVideoPath()) ' Get the file's attributes.
+                            ' Archive, as above, marks that the file exists.
+                            Attr = GetAttr(camera.GetVideoPath()) Or FileAttribute.Archive ' Get the file's attributes.
                         Catch ex As System.IO.FileNotFoundException
                             Attr = 0  ' no such file
                         End Try

@@ -51,6 +51,7 @@ Public Class ConfigEditorTests
                                     ClickCell(editor.MotionGrid1, 1, 2)
                                     Assert.Contains("(Changed)", editor.Text)
                                     AcceptSaveDialog(editor)
+                                    Answer("Save Configuration", "Yes", Sub(t) Return)
                                     editor.cmd_save.PerformClick()
                                 End Sub)
         f.TabControl1.SelectedTab = f.TabPage2
