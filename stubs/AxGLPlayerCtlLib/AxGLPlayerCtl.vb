@@ -1,8 +1,8 @@
 ' Stand-in for the maker's ActiveX video player (AxGLPlayerCtlLib.AxGLPlayerCtl), whose interop
 ' assembly and control cannot be had here. It is a plain Control with the members and events the
 ' viewer calls: a real playlist and play clock, clip lengths read from the AVI headers, clip saving
-' by copying the source files' bytes (and a source .smi) and stills saved from its own surface. It does not decode or
-' render video, and it raises no GPSRefresh, since nothing here carries live GPS.
+' by copying the source files' bytes (and a source .smi) and stills saved from its own surface. It
+' does not decode or render video, and it raises no GPSRefresh, since nothing here carries live GPS.
 Imports System.ComponentModel
 Imports System.Drawing.Imaging
 Imports System.IO
