@@ -41,6 +41,7 @@ Public Class MRU
                     m_path_list(valuecnt) = key.GetValue(valuename)
                     valuecnt += 1
                 Next
+                key.Close()
             End If
         Catch ex As Exception
         End Try
@@ -55,6 +56,7 @@ Public Class MRU
                 ' Value names are the slot indexes. Empty slots are not written.
                 If Not m_path_list(i) = "" Then key.SetValue(i, m_path_list(i))
             Next
+            key.Close()
         Catch ex As Exception
         End Try
     End Sub

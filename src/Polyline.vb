@@ -39,7 +39,7 @@ Public Class PolyLine
     End Function
 
     Public Function GetColour() As String
-        Return "#" & Hex(m_nColour)
+        Return "#" & Hex(m_nColour).PadLeft(6, "0"c)
     End Function
 
     Public Function GetNumLevels() As Integer
@@ -116,13 +116,14 @@ Public Class PolyLine
             End If
         Next
         m_sEncodedPoints = sEncodedPoints
+        m_nLevels = 18
     End Sub
 
     Public Sub DPEncode(Optional ByVal nNumLevels As Integer = 18, Optional ByVal nZoomFactor As Integer = 2, Optional ByVal dVerySmall As Double = 0.00001, Optional ByVal bForceEndpoints As Boolean = True)
         Dim nMaxLoc As Integer, segment_stack As Stack, work() As Integer, i As Integer, dMaxDist As Double, dMaxOverall As Double
         Dim dUseLev() As Double, zoomLevelBreaks() As Double, fLen As Double, p0 As Coordinate, p1 As Coordinate, d As Double
-        ' With two or fewer points, nothing is encoded and the old strings remain.
-        If m_nCoords > 2 Then
+        ' With fewer than two points, nothing is encoded and the old strings remain.
+        If m_nCoords >= 2 Then
             i = 0
             dMaxOverall = 0
             ReDim dUseLev(m_nCoords - 1)

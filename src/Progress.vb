@@ -27,6 +27,7 @@ Partial Public Class Progress
         Public Text As String
         Public Sub New(ProgressStart As Double, ProgressEnd As Double, Text As String)
             Me.ProgressStart = ProgressStart
+            Me.Progress = ProgressStart
             Me.ProgressEnd = ProgressEnd
             Me.Text = Text
         End Sub

@@ -244,6 +244,8 @@ Public Class ScrollImage
         End If
 
         RaiseEvent PanelPaintFG(Me, e)
+        panel_translate.Dispose()
+        image_translate.Dispose()
     End Sub
 
     Private Sub image_panel_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles image_panel.MouseEnter
@@ -298,6 +300,7 @@ Public Class ScrollImage
             End If
             If new_value <> Me.image_scroll_x.Value Then
                 Me.image_scroll_x.Value = new_value
+                Me.image_panel.Invalidate()
             End If
         End If
 
@@ -317,6 +320,7 @@ Public Class ScrollImage
             End If
             If new_value <> Me.image_scroll_y.Value Then
                 Me.image_scroll_y.Value = new_value
+                Me.image_panel.Invalidate()
             End If
         End If
     End Sub

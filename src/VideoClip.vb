@@ -264,6 +264,7 @@ Public Class VideoClip
     Public Shared Function clip_name(ByVal busid As String, ByVal t0 As Double) As String
         Dim clip As New VideoClip(Nothing)
         clip.busid = busid
+        clip.path_list(0) = ""
         Return clip.clip_basename(t0) & ".avi"
     End Function
 

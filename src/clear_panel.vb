@@ -14,12 +14,13 @@ Public class clear_panel
       ' positive.
       Dim lgd3 As Graphics = Graphics.FromImage(back_bmp)
       ' clear old off screen image
-      lgd3.FillRectangle(New SolidBrush(Black), New Rectangle(New Point(0, 0), back_bmp.Size))
+      lgd3.FillRectangle(Brushes.Black, New Rectangle(New Point(0, 0), back_bmp.Size))
       ' let the Control draw in the off screen bitmap
       MyBase.OnPaint(New PaintEventArgs(lgd3, pe.ClipRectangle))
       ' now draw the off screen buffer to the target graphics object
       ' passed in to us
       pe.Graphics.DrawImage(back_bmp, 0, 0)
+      lgd3.Dispose()
       ' note we don't dispose the back_bmp as we will reuse this
       ' on the next Paint
    End Sub
@@ -34,6 +35,7 @@ Public class clear_panel
          ' Drawing at 0,0 then shows only its top-left part.
          If back_bmp Is Nothing OrElse (Width > back_bmp.Size.Width Or Height > back_bmp.Size.Height) Then
             ' only make the back_bmp bigger or when we don't have one yet
+            If back_bmp IsNot Nothing Then back_bmp.Dispose()
             back_bmp = New System.Drawing.Bitmap(Size.Width, Size.Height)
          End If
       End If

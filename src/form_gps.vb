@@ -392,7 +392,7 @@ Public Class form_gps
         WriteLine("try {")
 
         WriteLine("window.map = new google.maps.Map(document.getElementById(""map_canvas""), {")
-        WriteLine("center: new google.maps.LatLng(" & dCenterLat & ", " & dCenterLon & "),")
+        WriteLine("center: new google.maps.LatLng(" & dCenterLat.ToString(Globalization.CultureInfo.InvariantCulture) & ", " & dCenterLon.ToString(Globalization.CultureInfo.InvariantCulture) & "),")
         WriteLine("zoom: " & nZoomLevel & ",")
         WriteLine("zoomControlOptions: {")
         WriteLine("position: google.maps.ControlPosition.LEFT_TOP")

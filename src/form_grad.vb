@@ -43,6 +43,7 @@ Public Class form_grad
         ' Invalidates the whole client area, so the entire background is repainted and not just
         ' the newly exposed strips.
         Me.Invalidate(Me.ClientRectangle)
+        MyBase.OnResize(e)
     End Sub
 
 #End Region

@@ -20,7 +20,7 @@ Private m_cameras As Collection
 Private m_sCurrent As String
 Private m_nNamingConvention As Integer
 
-Private Declare Sub CopyMemory Lib "kernel32" Alias "RtlMoveMemory" (ByRef Destination As NMHDR, ByRef Source As Integer, ByVal Length As Integer)
+Private Declare Sub CopyMemory Lib "kernel32" Alias "RtlMoveMemory" (ByRef Destination As NMHDR, ByVal Source As Integer, ByVal Length As Integer)
 Private Declare Function GetDlgItem Lib "user32" (ByVal dDlg As Integer, ByVal nIDDlgItem As Integer) As Integer
 Private Declare Function SendMessageLong Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMesg As Integer, ByVal wParam As Integer, ByVal lParam As String) As Integer
 Private Declare Function EnableWindow Lib "user32" (ByVal hwnd As Integer, ByVal fEnable As Integer) As Integer
@@ -461,10 +461,14 @@ Private Function OFNHookProc(ByVal hwnd As Integer, ByVal uMsg As Integer, ByVal
                 EnableWindow(GetDlgItem(hwnd, i), 0)
             Next
             Application.DoEvents()
-            ' Check the current camera check box, if it's available
+            ' Check the current camera check box, if it's available. The Current radio button is
+            ' checked, so only that camera is selected, whatever an earlier pass left selected.
+            For Each cur In m_cameras
+                cur.SetSelected(False)
+            Next
             Try
                 ' Item throws when m_sCurrent is not a key, including when it is empty. The catch
-                ' then leaves every selection and check box as it was.
+                ' then leaves every check box as it was.
                 cur = m_cameras.Item(m_sCurrent)
                 cur.SetSelected(True)
                 If cur.GetCtrlID <> 0 Then

@@ -43,6 +43,23 @@ Public Class GpsTests
             Dim points = Decode(route.GetEncodedPoints())
             Assert.Equal({south, west}, points.First(), New RoundedComparer())
             Assert.Equal({north, west}, points.Last(), New RoundedComparer())
+            For Each b As BusVideos In Field(f, "bus_clips")
+                For Each c As VideoClip In b.clips
+                    For Each p As PolyLine In c.m_polyLines
+                        Assert.Matches("^#[0-9A-F]{6}$", p.GetColour())
+                    Next
+                Next
+            Next
+
+            ' Under a culture that writes a decimal comma the page still takes a decimal point.
+            Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Try
+                gps.GenerateHTMLMap("GPS Map", (north + south) / 2, west, 11)
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
+            Assert.Contains("center: new google.maps.LatLng(" & ((north + south) / 2) & ", " & west & "),", Page(f))
 
             GetType(MenuItem).GetMethod("OnPopup", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f.menu_view_gps_mapping, {EventArgs.Empty})
             Assert.Equal("Hide Map", f.menu_view_gps_mapping_show.Text)

@@ -102,6 +102,20 @@ Public Class OpenRecordingTests
     End Sub
 
     <Fact>
+    Public Sub AStagePushedAtOnceInsideAnotherStartsWhereItsParentStands()
+        ' As dir_open pushes "Sensors" and bus_clips_loaded at once pushes "Clip Timeline".
+        Dim prog As Progress = Field(f, "prog")
+        prog.Start("Loading Videos", "Reading list of video clips")
+        prog.Push(0.7, "Clips")
+        prog.Pop()
+        prog.Push(0.9, "Sensors")
+        prog.Push(0.3, "Clip Timeline")
+        prog.setprogress(0)
+        Assert.Equal(70, prog.ProgBar.Value * 100 \ prog.ProgBar.Maximum)
+        prog.Done()
+    End Sub
+
+    <Fact>
     Public Sub CancelDuringLoadLeavesAnEmptyView()
         Dim prog As Progress = Field(f, "prog")
         Dim t As New Timer With {.Interval = 1}

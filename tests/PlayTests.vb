@@ -66,6 +66,26 @@ Public Class PlayTests
     End Sub
 
     <Fact>
+    Public Sub GraphScrollsAndRepaintsWhileADragIsHeldPastItsEdge()
+        ' A narrower window leaves the graph wider than its panel.
+        f.Width = 300
+        Pump()
+        Dim bar As HScrollBar = Field(f.graph_panel, "_image_scroll_x")
+        Dim panel As Control = Field(f.graph_panel, "_image_panel")
+        Assert.True(bar.Visible)
+        Dim paints = 0
+        AddHandler f.graph_panel.PanelPaintBG, Sub() paints += 1
+        ' The captured pointer is held to the right of the panel; the auto-scroll timer moves on.
+        Invoke(f.graph_panel, "image_panel_MouseMove", panel, New MouseEventArgs(MouseButtons.Left, 0, panel.Width + 20, 10, 0))
+        Pump()
+        paints = 0
+        Invoke(f.graph_panel, "scroll_timer_Tick", panel, EventArgs.Empty)
+        Pump()
+        Assert.True(bar.Value > 0)
+        Assert.True(paints > 0)
+    End Sub
+
+    <Fact>
     Public Sub SelectingASensorEventSeeksToIt()
         f.TabControl1.SelectedTab = f.TabPage3
         Pump()

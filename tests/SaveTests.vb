@@ -88,6 +88,23 @@ Public Class SaveTests
     End Sub
 
     <Fact>
+    Public Sub SaveDialogOpensWithOnlyTheCurrentCameraSelected()
+        SelectSpan()
+        Invoke(f, "GatherCameras", 0)
+        Dim cameras As Collection = Field(f, "sel_cameras")
+        ' A reopened dialog (after "No" to overwriting) finds the earlier pass's "All" choice.
+        For Each cam In cameras
+            cam.SetSelected(True)
+        Next
+        Dim dlg As New SaveFileDialogEx(f)
+        dlg.SetFile("saved")
+        dlg.SetInitialDirectory(rec.Root)
+        dlg.SetAvail(cameras)
+        dlg.ShowDlg()
+        Assert.Equal({True, False}, cameras.Cast(Of Object).Select(Function(c) CBool(c.IsSelected())).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub EmailedClipLeavesItsMessageAndAttachmentsInTheOutbox()
         SelectSpan()
         f.menu_clip_email.PerformClick()
