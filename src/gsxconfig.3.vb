@@ -85,9 +85,9 @@ Partial Public Class gsxconfig
 			path = Me.file_path
 		End If
 
-		' The path, or file_path when path is empty, must contain a separator. Everything before
-		' the last one becomes the dialog's starting folder.
-		file_path = path.Substring(0, path.LastIndexOf(System.IO.Path.DirectorySeparatorChar))
+		' Everything before the last separator of the path, or of file_path when path is empty,
+		' becomes the dialog's starting folder; without a separator it is empty.
+		file_path = path.Substring(0, Math.Max(path.LastIndexOf(System.IO.Path.DirectorySeparatorChar), 0))
 		' setup
 		file_dlg.ValidateNames = True
 		' The built-in overwrite prompt is off because the attribute checks below ask their own
@@ -170,9 +170,9 @@ Partial Public Class gsxconfig
 		End If
 
 		' The bus ID comes from the file name up to its first dot, so "C:\cfg\bus12.gsxcfg" gives
-		' "bus12". The name must contain a dot.
+		' "bus12". A name without a dot is the bus ID whole.
 		busid = file_path.Substring(file_path.LastIndexOf("\") + 1)
-		busid = busid.Substring(0, busid.IndexOf("."))
+		If busid.IndexOf(".") >= 0 Then busid = busid.Substring(0, busid.IndexOf("."))
 
 		' The save dialog proposes the bus ID text as the file name. When it differs from the
 		' current name, the dialog starts from the current folder.

@@ -154,8 +154,7 @@ Partial Public Class gsxconfig
         xml_load_combo(load, dom, "max_record_size", ctl_record_max_size, False)
 
         If load Then
-            ' This list is not cleared first, so each load call appends another full set of
-            ' entries.
+            ctl_startup_delay.Items.Clear()
             ctl_startup_delay.Items.Add(New LabelValue("No Delay", 0))
             ' Labels are hh:mm:ss, but the stored value is minutes: "01:15:00" is 75.
             If m_viewer.product_matches("product-viperfish_deep") Then
@@ -185,6 +184,7 @@ Partial Public Class gsxconfig
         xml_load_text(load, dom, "startup_delay", ctl_startup_delay)
 
         If load Then
+            ctl_shutdown_delay.Items.Clear()
             ' "No Extend" (0) is left out for any product matching product-viperfish. Such
             ' products get "Always On" (255) at the end of the list instead.
             If Not m_viewer.product_matches("product-viperfish") Then

@@ -38,13 +38,13 @@ End Class
 Module xml_util
     Public Function xml_add_node(ByVal dom As XmlNode, ByVal name As String) As XmlNode
         Dim el As XmlNode
-        el = dom.OwnerDocument.CreateElement("sensor")
+        el = dom.OwnerDocument.CreateElement(name)
         dom.AppendChild(el)
         Return el
     End Function
     Public Sub xml_add_attr(ByVal dom As XmlNode, ByVal name As String, ByVal val As String)
         Dim attr As XmlAttribute
-        attr = dom.OwnerDocument.CreateAttribute("idx")
+        attr = dom.OwnerDocument.CreateAttribute(name)
         attr.Value = val
         dom.Attributes.SetNamedItem(attr)
     End Sub
@@ -72,6 +72,7 @@ Module xml_util
             If ctl.GetType.IsInstanceOfType(New ComboBox) Then
                 Dim cb As ComboBox = ctl
                 Dim li As LabelValue
+                cb.SelectedIndex = -1
                 For n = 0 To cb.Items.Count - 1
                     ' Every item must be a LabelValue, or this cast throws.
                     li = cb.Items(n)

@@ -112,13 +112,17 @@ Public Class ConfigEditorTests
     <Fact>
     Public Sub ClosingAChangedFileAsksAndNoLeavesTheFileAsItWas()
         Dim before = File.ReadAllText(cfg)
-        Dim asked As String = ""
+        Dim asked As String = "", keptOpen As Boolean
         WhenShown(Of gsxconfig)(Sub(editor)
                                     editor.ctl_pulses_per_mile.Text = "123"
+                                    Answer("Save Configuration", "Cancel", Sub(t) Return)
+                                    editor.cmd_cancel.PerformClick()
+                                    keptOpen = editor.Visible
                                     Answer("Save Configuration", "No", Sub(t) asked = t)
                                     editor.cmd_cancel.PerformClick()
                                 End Sub)
         f.config_edit(cfg)
+        Assert.True(keptOpen)
         Assert.Equal("Save Configuration", asked)
         Assert.Equal(before, File.ReadAllText(cfg))
     End Sub
