@@ -198,6 +198,7 @@ Partial Public Class main_form
 
             If Not regkey Is Nothing Then
                 regkey.SetValue(exe, product_name)
+                regkey.Close()
             End If
         Catch ex As Exception
         End Try
@@ -622,8 +623,8 @@ Partial Public Class main_form
 				nchk = nchk Xor Asc(sData.Chars(i))
 			Next
 
-			' Compared as text. Hex returns uppercase digits.
-			bIsValid = (Hex(nchk) = m.Groups("checksum").Value)
+			' Compared as text, as the sentence writes it: two uppercase digits.
+			bIsValid = (Hex(nchk).PadLeft(2, "0"c) = m.Groups("checksum").Value)
 		End If
 
 		ValidateNMEASentence = bIsValid

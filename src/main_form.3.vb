@@ -182,7 +182,7 @@ Partial Public Class main_form
                 'allows more than one sensor to be selected
                 For i As Integer = 0 To .sensors.Length - 1
                     If .sensors(i).display_bar <> 0 Then
-                        If (i > 0) Then names = names & ","
+                        If (names.Length > 0) Then names = names & ","
                         ' Doubling single quotes keeps each sensor name a single SQL string
                         ' literal.
                         names = names & "'" & Replace(.sensors(i).name, "'", "''") & "'"
@@ -198,9 +198,9 @@ Partial Public Class main_form
                         'get the GPS coord closest to the sensor time
                         'first try to use GGA from raw
                         Dim coord(,) As String = c.sql_select("select time, value from sensor where name='gps-raw' and value like '$GPGGA%' and round(time,0) >= " & tbl(row, 0) - 2 & " and round(time,0) <= " & tbl(row, 0) + 2, trace)
-                        ' Nothing means no raw GGA rows in the window. In that case the whole
-                        ' 'gps' table is searched instead.
-                        If (coord IsNot Nothing) Then
+                        ' Nothing, or only row 0 with the column names, means no raw GGA rows in
+                        ' the window. In that case the whole 'gps' table is searched instead.
+                        If (coord IsNot Nothing AndAlso UBound(coord, 1) > 0) Then
                             'create marker from raw GPS data
                             MarkersFromRawGPS(coord, c, tbl(row, 2), tbl(row, 0))
                             Continue For
@@ -249,7 +249,9 @@ Partial Public Class main_form
                 End If
             End If
         Next
-        'create marker from the GPS data with the closest time to the sensor time
+        'create marker from the GPS data with the closest time to the sensor time; row 0 holds the
+        'column names, so without a usable fix there is no marker
+        If row_inc = 0 Then Exit Sub
         Dim rowTime As Double = tbl(row_inc, 0)
         Dim rowVal As String = tbl(row_inc, 1)
         If ValidateNMEASentence(rowVal) Then
@@ -261,17 +263,17 @@ Partial Public Class main_form
                 If parts(3) = "S" Then lat = -lat
                 lon = CType(mlon.Groups("degrees").Value, Double) + CType(mlon.Groups("minutes").Value, Double) / 60
                 If parts(5) = "W" Then lon = -lon
+                ' m_nCoords is both the marker count and the next free slot. The array is grown to
+                ' exactly m_nCoords + 1 entries before the write.
+                If (c.m_markerCoord Is Nothing) Then
+                    ReDim Preserve c.m_markerCoord(0)
+                Else
+                    ReDim Preserve c.m_markerCoord(c.m_nCoords)
+                End If
+                c.m_markerCoord(c.m_nCoords).coord = New Coordinate(lat, lon)
+                c.m_markerCoord(c.m_nCoords).sensorName = sensorName
+                c.m_nCoords += 1
             End If
-            ' m_nCoords is both the marker count and the next free slot. The array is grown to
-            ' exactly m_nCoords + 1 entries before the write.
-            If (c.m_markerCoord Is Nothing) Then
-                ReDim Preserve c.m_markerCoord(0)
-            Else
-                ReDim Preserve c.m_markerCoord(c.m_nCoords)
-            End If
-            c.m_markerCoord(c.m_nCoords).coord = New Coordinate(lat, lon)
-            c.m_markerCoord(c.m_nCoords).sensorName = sensorName
-            c.m_nCoords += 1
         End If
     End Sub
 
@@ -290,7 +292,9 @@ Partial Public Class main_form
                 timeDiff = t
             End If
         Next
-        'create marker from the GPS data with the closest time to the sensor time
+        'create marker from the GPS data with the closest time to the sensor time; row 0 holds the
+        'column names, so without a fix within 20 s there is no marker
+        If row_inc = 0 Then Exit Sub
         Dim rowTime As Double = tbl(row_inc, 0)
         Dim rowVal As String = tbl(row_inc, 1)
         Dim m As Match = srx.Match(rowVal)
@@ -569,6 +573,7 @@ Partial Public Class main_form
                 End If
             Next
         Next
+        brush.Dispose()
     End Sub
 
 End Class

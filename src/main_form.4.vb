@@ -33,16 +33,17 @@ Partial Public Class main_form
         Catch e As Exception
 
         End Try
+        pen.Dispose()
     End Sub
 
     Public Sub graph_draw_label(ByRef gr As System.Drawing.Graphics)
         If gr Is Nothing Then Return
 
-        Dim font As New System.Drawing.Font("Arial", 8)
-        Dim brush As New System.Drawing.SolidBrush(System.Drawing.Color.White)
-
         Dim c As VideoClip = clip_current()
         If c Is Nothing Then Exit Sub
+
+        Dim font As New System.Drawing.Font("Arial", 8)
+        Dim brush As New System.Drawing.SolidBrush(System.Drawing.Color.White)
 
         ' Labels are drawn at the horizontal scroll offset.
         Dim x As Long = graph_panel.image_scroll_x.Value
@@ -58,6 +59,8 @@ Partial Public Class main_form
 
             End Try
         Next
+        font.Dispose()
+        brush.Dispose()
     End Sub
 
     Public Sub update_graph()

@@ -69,6 +69,24 @@ Public Class GpsTests
     End Sub
 
     <Fact>
+    Public Sub SensorEventsTakeTheirMarkerFromTheNearestUsableRawFix()
+        Using fixture As New RecordingFixture(open:=False)
+            Dim db = Sqlite.Open(Path.Combine(fixture.rec.Root, "video", "bus12-20091030-123000-00.db"))
+            Const ins = "insert into sensor(time, name, label, value, pin) values (?, ?, ?, ?, ?)"
+            ' At the alarm at 10 s only three satellites; at the one at 30 s a fix whose checksum
+            ' is written with a leading zero.
+            Sqlite.Exec(db, ins, TestRecording.Bus12Start + 10, "gps-raw", "gps-raw", "$GPGGA,123030,4916.500,N,12307.300,W,1,03,0.9,545,M,46.9,,,*0E", 0)
+            Sqlite.Exec(db, ins, TestRecording.Bus12Start + 30, "gps-raw", "gps-raw", "$GPGGA,123030,4916.500,N,12307.300,W,1,08,0.9,545,M,46.9,,,*05", 0)
+            Sqlite.Close(db)
+            fixture.f.file_open({fixture.rec.Root})
+            Dim c = VideoClipOf(fixture.f, "bus12")
+            Assert.Equal(1, c.m_nCoords)
+            Assert.Equal(3, c.m_markerCoord(0).sensorName)
+            Assert.Equal(49 + 16.5 / 60, c.m_markerCoord(0).coord.Latitude(), 5)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ShowMapWithoutGpsBuildsTheNoDataPage()
         Using fixture As New RecordingFixture(withGps:=False)
             Dim f = fixture.f

@@ -33,6 +33,10 @@ Public Class OptionsTests
 
         Assert.False(IconAt(10))
         Assert.True(IconAt(40))
+        ' The map's markers follow the chosen sensors from the next load.
+        f.file_open({rec.Root})
+        Dim c = VideoClipOf(f, "bus12")
+        Assert.Equal({5}, c.m_markerCoord.Take(c.m_nCoords).Select(Function(m) m.sensorName).ToArray())
         Assert.Equal(0, bus12.sensors(bus12.sensor_index("3")).display_bar)
         Dim key = Registry.CurrentUser.OpenSubKey(f.options_key() & "\sensor_display_0")
         Assert.Equal("3", key.GetValue("name"))
