@@ -161,7 +161,9 @@ Partial Class main_form
                     ' Colours cycle through the palette: with 5 colours, sensor 7 gets colour 2.
                     If sensor_template(si).markerColour = Nothing Then sensor_template(si).markerColour = m_sSensorColour(si Mod m_sSensorColour.Length)
                     reg_sensor_display.SetValue("marker colour", sensor_template(si).markerColour)
+                    reg_sensor_display.Close()
                 Next
+                reg.Close()
             End If
 
         Catch ex As Exception
@@ -180,6 +182,7 @@ Partial Class main_form
                     sensor_template(si).markerChar = (sensor_template(si).label.Substring(0, 1))
                     sensor_template(si).markerColour = m_sSensorColour(si Mod m_sSensorColour.Length)
                 Next
+                Exit Sub
             End If
             ' Each read passes the current value as default, so a missing registry value leaves
             ' the in-memory setting as it was.
@@ -211,6 +214,8 @@ Partial Class main_form
                             Else
                                 sensor_template(di).markerColour = CStr(reg_sensor_display.GetValue("marker colour", sensor_template(di).markerColour))
                             End If
+                            If markerRegKey IsNot Nothing Then markerRegKey.Close()
+                            reg_sensor_display.Close()
                         Else
                             sensor_template(di).markerChar = (sensor_template(di).label.Substring(0, 1))
                             sensor_template(di).markerColour = m_sSensorColour(di Mod m_sSensorColour.Length)
@@ -221,6 +226,7 @@ Partial Class main_form
                     sensor_template(di).markerColour = m_sSensorColour(di Mod m_sSensorColour.Length)
                 End If
             End If
+            Reg.Close()
         Catch ex As Exception
         End Try
     End Sub 'options_load
@@ -250,8 +256,9 @@ Partial Class main_form
             Process1.Start()
         Catch ex As System.ComponentModel.Win32Exception When Environment.OSVersion.Platform = PlatformID.Unix
             ' Mono's shell execute does not hand a URL on to the desktop; xdg-open does.
-            Process.Start("xdg-open", """" & url & """")
+            Process.Start("xdg-open", """" & url & """").Dispose()
         End Try
+        Process1.Dispose()
     End Sub 'open_url
 
 

@@ -310,7 +310,7 @@ Partial Public Class main_form
         Dim ic, nc As Integer
         ' clear the bitmap
         Dim y_off As Long = 4
-        gr.FillRectangle(New SolidBrush(Color.Black), x0, y1, x1 - x0, y0 - y1)
+        gr.FillRectangle(Brushes.Black, x0, y1, x1 - x0, y0 - y1)
 
         ' if the number of videos is zero don't try to draw anything
         If bus_clips.Count <= 0 Then Exit Sub
@@ -442,6 +442,7 @@ FINISHED:
                         , LinearGradientMode.Vertical)
 
         gr.FillRectangle(brush, rgn)
+        brush.Dispose()
 
     End Sub
 
@@ -458,6 +459,7 @@ FINISHED:
         perr = New String(Chr(0), 4096)
         Dim z As String(,) = ags_sqlite.ags_sqlite_get_table(CInt(dbh), sql, perr)
         If z Is Nothing Then
+            img.Dispose()
             Exit Sub
         End If
 
@@ -484,6 +486,7 @@ FINISHED:
             End If
             lastval = v
         Next
+        img.Dispose()
     End Sub
 
     Public Sub clip_draw_gps_speed(ByVal gr As Graphics, ByVal c As VideoClip, _
@@ -570,10 +573,10 @@ SKIP_MIN_MAX:
         Dim path As New GraphicsPath
         path.StartFigure()
         path.AddLines(pts)
-        gr.DrawPath(New Pen(Color.Red), path)
+        gr.DrawPath(Pens.Red, path)
         path.AddLine(New Point(CInt(c.x1), CInt(c.y0)), New Point(CInt(c.x0), CInt(c.y0)))
         path.CloseFigure()
-
+        path.Dispose()
 
     End Sub
 

@@ -160,6 +160,7 @@ Partial Public Class main_form
     Private Sub CloseGPS()
         If (m_form_gps IsNot Nothing) Then
             m_form_gps.Close()
+            m_form_gps = Nothing
             ' Resetting the state lets the next ShowGPS generate a fresh page.
             m_webPageState = PageStates.None
         End If
@@ -270,7 +271,7 @@ Partial Public Class main_form
                                 ' blank. Later gaps are filled with blank video. Example: previous
                                 ' span ending at 200 and next starting at 230 give 30 seconds of
                                 ' blank.
-                                If (tlast <> 0.0) And (t1 > tlast) Then
+                                If (tlast <> 0.0) And (t0 > tlast) Then
                                     dt = t0 - tlast
                                     m_player.SaveClipAppend("blank", 0, CInt(dt))
                                 End If
@@ -294,7 +295,7 @@ Partial Public Class main_form
         Try
             dproc = evnt.part
             Dim dmax As Double = evnt.total
-            prog.setprogress(dmax / 100, Nothing)
+            prog.setprogress(dproc / dmax, Nothing)
         Catch ex As Exception
         End Try
     End Sub
@@ -375,9 +376,9 @@ Partial Public Class main_form
         Dim degreesLon As Double = Math.Truncate(evnt.lon)
         ' Raw fixes arrive as whole degrees plus minutes/100, e.g. 45.3000 = 45°30'. The fraction
         ' ×100 /60 turns the minutes into decimal degrees, so 45.3000 becomes 45.5 and -73.1500
-        ' becomes -73.25. The sign of the degree part keeps west and south negative.
-        Dim latitude As Double = Math.Round(degreesLat + Math.Sign(degreesLat) * 100 * (Math.Abs(evnt.lat) - Math.Abs(degreesLat)) / 60, 6)
-        Dim longitude As Double = Math.Round(degreesLon + Math.Sign(degreesLon) * 100 * (Math.Abs(evnt.lon) - Math.Abs(degreesLon)) / 60, 6)
+        ' becomes -73.25. The sign of the fix keeps west and south negative, also within a degree of 0.
+        Dim latitude As Double = Math.Round(degreesLat + Math.Sign(evnt.lat) * 100 * (Math.Abs(evnt.lat) - Math.Abs(degreesLat)) / 60, 6)
+        Dim longitude As Double = Math.Round(degreesLon + Math.Sign(evnt.lon) * 100 * (Math.Abs(evnt.lon) - Math.Abs(degreesLon)) / 60, 6)
 
         ' With a map loaded, only the marker moves, and only once the page is Ready. Otherwise the
         ' first fix builds the map while the window is visible.

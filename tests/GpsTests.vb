@@ -95,6 +95,12 @@ Public Class GpsTests
             Assert.True(gps.IsNoData())
             Assert.Contains("/html/No_GPS_Data.png", Page(f))
             Assert.True(File.Exists(Path.Combine(f.exe_path, "html", "No_GPS_Data.png")))
+
+            ' Once the page's script reports it loaded, a fix from the player (degrees + minutes /
+            ' 100) within a degree of 0,0 builds the map there.
+            gps.PageReady()
+            Invoke(f, "GPSRefresh", f.m_player, New AxGLPlayerCtlLib.Events_GPSRefreshEvent With {.lat = 0.3, .lon = -0.15})
+            Assert.Contains("center: new google.maps.LatLng(0.5, -0.25),", Page(f))
         End Using
     End Sub
 

@@ -31,7 +31,11 @@ Public Class SaveTests
     <Fact>
     Public Sub SavedClipHoldsTheVideoAndTheSensorRowsOfTheSpan()
         Dim span = SelectSpan()
+        Dim prog As Progress = Field(f, "prog"), shown As New List(Of Integer)
+        AddHandler f.m_player.SaveClipProgress, Sub() shown.Add(prog.ProgBar.Value * 100 \ prog.ProgBar.Maximum)
         f.menu_clip_save.PerformClick()
+        ' The one file written is the whole save.
+        Assert.Equal({100}, shown)
 
         Dim name = Text.RegularExpressions.Regex.Replace(bus12.clip_basename(span(0)), "-00$", "")
         Dim saved = Path.Combine(rec.Root, "clip", name)
@@ -49,7 +53,6 @@ Public Class SaveTests
         Assert.Equal(span(1), CDbl(stops.Single()), 3)
         ' The alarm at 10 s becomes the state at the start; the one at 30 s lies inside.
         Assert.Equal({span(0), TestRecording.Bus12Start + 30.0}, alarms.Select(Function(t) CDbl(t)).ToArray())
-        Dim prog As Progress = Field(f, "prog")
         Assert.False(prog.Busy())
     End Sub
 

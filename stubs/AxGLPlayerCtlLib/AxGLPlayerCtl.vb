@@ -216,8 +216,8 @@ Namespace AxGLPlayerCtlLib
         End Sub
 
         ''' <summary>Writes every begun file from its sources' bytes, and its .smi, raising
-        ''' SaveClipProgress with the overall percentage in total, then SaveClipComplete (0, or 1 on
-        ''' an I/O error).</summary>
+        ''' SaveClipProgress with the files written (part) of all (total), then SaveClipComplete (0,
+        ''' or 1 on an I/O error).</summary>
         Public Sub SaveClipCommit()
             Dim result As Integer = 0
             Dim done As Integer = 0
@@ -238,7 +238,7 @@ Namespace AxGLPlayerCtlLib
                         If smi IsNot Nothing Then File.Copy(smi, Path.ChangeExtension(save.Key, ".smi"), True) : Exit For
                     Next
                     done += 1
-                    RaiseEvent SaveClipProgress(Me, New Events_SaveClipProgressEvent(done, CInt(100 * done / m_saves.Count)))
+                    RaiseEvent SaveClipProgress(Me, New Events_SaveClipProgressEvent(done, m_saves.Count))
                 Next
             Catch ex As IOException
                 result = 1
