@@ -376,7 +376,8 @@ Partial Public Class main_form
         Dim degreesLon As Double = Math.Truncate(evnt.lon)
         ' Raw fixes arrive as whole degrees plus minutes/100, e.g. 45.3000 = 45°30'. The fraction
         ' ×100 /60 turns the minutes into decimal degrees, so 45.3000 becomes 45.5 and -73.1500
-        ' becomes -73.25. The sign of the fix keeps west and south negative, also within a degree of 0.
+        ' becomes -73.25. The sign of the fix keeps west and south negative, also within a degree
+        ' of 0.
         Dim latitude As Double = Math.Round(degreesLat + Math.Sign(evnt.lat) * 100 * (Math.Abs(evnt.lat) - Math.Abs(degreesLat)) / 60, 6)
         Dim longitude As Double = Math.Round(degreesLon + Math.Sign(evnt.lon) * 100 * (Math.Abs(evnt.lon) - Math.Abs(degreesLon)) / 60, 6)
 
