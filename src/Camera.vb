@@ -50,8 +50,8 @@ Friend Class Camera
         m_CtrlID = nID
     End Sub
 
-    Public Sub SetSelected(ByVal bSelcted As Boolean)
-        m_bSelected = bSelcted
+    Public Sub SetSelected(ByVal bSelected As Boolean)
+        m_bSelected = bSelected
     End Sub
 
     Public Function IsSelected() As Boolean

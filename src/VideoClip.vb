@@ -283,40 +283,40 @@ Public Class VideoClip
     ''' "*_YYYYMMDD-12*_*n*_bus.avi". The glob only narrows the list; load checks each stamp
     ''' exactly.
     ''' </summary>
-    Public Function MatchesClipName(ByVal namingConvetion As Integer, ByVal t0 As Double, ByVal busid As String, ByVal ext As String) As String
+    Public Function MatchesClipName(ByVal namingConvention As Integer, ByVal t0 As Double, ByVal busid As String, ByVal ext As String) As String
         Dim clipName As String
 
         clipName = "*_"
-        Dim bg1, bg2 As struct_tm
-        gmtime_libc(t0 - 5, bg1)
-        gmtime_libc(t0 + 5, bg2)
+        Dim tm_left, tm_right As struct_tm
+        gmtime_libc(t0 - 5, tm_left)
+        gmtime_libc(t0 + 5, tm_right)
 
         ' "*-*" also stands for the dash between date and time, which is written literally only
         ' once the day agrees.
-        If 0 <> bg2.tm_year - bg1.tm_year Then
+        If 0 <> tm_right.tm_year - tm_left.tm_year Then
             clipName = clipName & "*-*"
         Else
-            clipName = clipName & (1900 + bg1.tm_year)
-            If 0 <> bg2.tm_mon - bg1.tm_mon Then
+            clipName = clipName & (1900 + tm_left.tm_year)
+            If 0 <> tm_right.tm_mon - tm_left.tm_mon Then
                 clipName = clipName & "*-*"
             Else
-                clipName = clipName & (bg1.tm_mon + 1).ToString("D2")
-                If 0 <> bg2.tm_mday - bg1.tm_mday Then
+                clipName = clipName & (tm_left.tm_mon + 1).ToString("D2")
+                If 0 <> tm_right.tm_mday - tm_left.tm_mday Then
                     clipName = clipName & "*-*"
                 Else
-                    clipName = clipName & bg1.tm_mday.ToString("D2") & "-"
-                    If 0 <> bg2.tm_hour - bg1.tm_hour Then
+                    clipName = clipName & tm_left.tm_mday.ToString("D2") & "-"
+                    If 0 <> tm_right.tm_hour - tm_left.tm_hour Then
                         clipName = clipName & "*"
                     Else
-                        clipName = clipName & bg1.tm_hour.ToString("D2")
-                        If 0 <> bg2.tm_min - bg1.tm_min Then
+                        clipName = clipName & tm_left.tm_hour.ToString("D2")
+                        If 0 <> tm_right.tm_min - tm_left.tm_min Then
                             clipName = clipName & "*"
                         Else
-                            clipName = clipName & bg1.tm_min.ToString("D2")
-                            If 0 <> bg2.tm_sec - bg1.tm_sec Then
+                            clipName = clipName & tm_left.tm_min.ToString("D2")
+                            If 0 <> tm_right.tm_sec - tm_left.tm_sec Then
                                 clipName = clipName & "*"
                             Else
-                                clipName = clipName & bg1.tm_sec.ToString("D2")
+                                clipName = clipName & tm_left.tm_sec.ToString("D2")
                             End If
                         End If
                     End If
@@ -342,14 +342,14 @@ Public Class VideoClip
         Dim query As String
 
         Dim busid_pattern As String = ""
-        Dim dbg_ok As Boolean = False
+        Dim stamp_ok As Boolean = False
         Dim sql As String = ""
         Dim timezone_offset_loaded As Boolean = False
         Dim t0_ok As Boolean = False
-        Dim dbg_t As Long = 0
+        Dim stamp_t As Long = 0
 
         Dim g As struct_tm
-        Dim dbg As struct_tm
+        Dim stamp_tm As struct_tm
 
         Dim d As Integer
         Dim dbh As Long = 0
@@ -404,17 +404,17 @@ Public Class VideoClip
                     sec = m.Groups("second").Value
 
                     ' The file name's clock is read two ways. g goes through mktime_libc as this
-                    ' machine's local time (t0, dbg_t), and dbg goes with DST off through
+                    ' machine's local time (t0, stamp_t), and stamp_tm goes with DST off through
                     ' mkgmtime_libc as UTC. Only the UTC reading is compared with other files;
-                    ' dbg_t feeds the time zone estimate further down.
+                    ' stamp_t feeds the time zone estimate further down.
                     tm_pack(g, sec, minute, hr, mday, mon, year)
 
                     t0 = mktime_libc(g)
-                    dbg_t = t0
-                    dbg_ok = True
+                    stamp_t = t0
+                    stamp_ok = True
 
-                    tm_pack(dbg, sec, minute, hr, mday, mon, year)
-                    dbg.tm_isdst = 0
+                    tm_pack(stamp_tm, sec, minute, hr, mday, mon, year)
+                    stamp_tm.tm_isdst = 0
 
                 Case VideoClip.NAMING_CAMERA_FIRST_SHORT, VideoClip.NAMING_CAMERA_LAST_SHORT
                     busid = m.Groups("busid").Value
@@ -443,7 +443,7 @@ Public Class VideoClip
                     Dim t2_left, t2_rite As Double
                     ' This stamp and every candidate's stamp are both read as UTC, so they are
                     ' compared in the same frame whatever zone the recorder used.
-                    Dim t0f As Long = mkgmtime_libc(dbg)
+                    Dim t0f As Long = mkgmtime_libc(stamp_tm)
 
                     busid_pattern = MatchesClipName( _
                         defaultNamingConvention, _
@@ -457,7 +457,7 @@ Public Class VideoClip
                     If files.Length > 0 Then
                         'reset path_list
                         path_list(0) = ""
-                        Dim dbg2 As struct_tm
+                        Dim candidate_tm As struct_tm
 
                         t2_left = t0f - CLIP_TIMESTAMP_RANGE
                         t2_rite = t0f + CLIP_TIMESTAMP_RANGE
@@ -473,10 +473,10 @@ Public Class VideoClip
                                 minute = file_match.Groups("minute").Value
                                 sec = file_match.Groups("second").Value
 
-                                tm_pack(dbg2, sec, minute, hr, mday, mon, year)
-                                dbg2.tm_isdst = 0
+                                tm_pack(candidate_tm, sec, minute, hr, mday, mon, year)
+                                candidate_tm.tm_isdst = 0
 
-                                t2 = mkgmtime_libc(dbg2)
+                                t2 = mkgmtime_libc(candidate_tm)
                                 If t2 >= t2_left And t2 <= t2_rite Then
                                     'this loader t0 matches
                                     Dim camera_index As Int64
@@ -863,7 +863,7 @@ Public Class VideoClip
         End If
 
         ' Only for files whose name carries a time stamp and whose database gave no time zone.
-        If Not have_timezone_offset AndAlso dbg_ok Then
+        If Not have_timezone_offset AndAlso stamp_ok Then
             Dim local_offset As Integer
             local_offset = localtime_offset()
             ' The gap between the file name's clock read as local time and the database start time
@@ -873,7 +873,7 @@ Public Class VideoClip
             If t0_ok Then
                 'use timestamps, can not ask server timestamp
                 m_timezone_offset = local_offset _
-                                + Int((dbg_t - t0) / 3600 + 0.5) * 3600
+                                + Int((stamp_t - t0) / 3600 + 0.5) * 3600
             Else
                 ' Without database times, the name's clock is taken to be in this machine's zone,
                 ' using the offset that zone had at that moment, daylight saving included.
@@ -1153,11 +1153,11 @@ Public Class VideoClip
                                 ByVal y As Object) _
                                 As Integer Implements System.Collections.IComparer.Compare
 
-            Dim vnx As VideoClip = x
-            Dim vny As VideoClip = y
+            Dim clipX As VideoClip = x
+            Dim clipY As VideoClip = y
 
             ' Earlier t0 sorts first.
-            Return vnx.t0 - vny.t0
+            Return clipX.t0 - clipY.t0
         End Function
     End Class
 

@@ -12,15 +12,15 @@ Public class clear_panel
    Protected Overrides Sub OnPaint(ByVal pe As System.Windows.Forms.PaintEventArgs)
       ' back_bmp must already exist. The Resize handler creates it only once both dimensions are
       ' positive.
-      Dim lgd3 As Graphics = Graphics.FromImage(back_bmp)
+      Dim back_gr As Graphics = Graphics.FromImage(back_bmp)
       ' clear old off screen image
-      lgd3.FillRectangle(Brushes.Black, New Rectangle(New Point(0, 0), back_bmp.Size))
+      back_gr.FillRectangle(Brushes.Black, New Rectangle(New Point(0, 0), back_bmp.Size))
       ' let the Control draw in the off screen bitmap
-      MyBase.OnPaint(New PaintEventArgs(lgd3, pe.ClipRectangle))
+      MyBase.OnPaint(New PaintEventArgs(back_gr, pe.ClipRectangle))
       ' now draw the off screen buffer to the target graphics object
       ' passed in to us
       pe.Graphics.DrawImage(back_bmp, 0, 0)
-      lgd3.Dispose()
+      back_gr.Dispose()
       ' note we don't dispose the back_bmp as we will reuse this
       ' on the next Paint
    End Sub

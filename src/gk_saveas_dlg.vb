@@ -446,7 +446,6 @@ Private Function OFNHookProc(ByVal hwnd As Integer, ByVal uMsg As Integer, ByVal
     Dim nCode As Integer, nID As Integer
     Dim cur As Camera
     Dim i As Integer
-    Dim sz As String
     Dim bHandled As Integer = 0
 
     Select Case uMsg

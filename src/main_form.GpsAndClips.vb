@@ -314,7 +314,7 @@ Partial Public Class main_form
         End If
     End Sub
 
-    Private Function IsNetworkAvailavle() As Boolean
+    Private Function IsNetworkAvailable() As Boolean
         Return NetworkInterface.GetIsNetworkAvailable()
     End Function
 

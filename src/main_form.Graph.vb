@@ -156,8 +156,6 @@ Partial Public Class main_form
             Next
         Next
 
-        Dim t_at As Double
-
         If clips IsNot Nothing Then
 
             Array.Sort(clips, New VideoClip.CompareT0())
@@ -457,8 +455,8 @@ FINISHED:
         sql = "select time, value from sensor where name='" & _
                Replace(c.sensors(sensor_index).name, "'", "''") & "'order by time"
         perr = New String(Chr(0), 4096)
-        Dim z As String(,) = ags_sqlite.ags_sqlite_get_table(CInt(dbh), sql, perr)
-        If z Is Nothing Then
+        Dim tbl As String(,) = ags_sqlite.ags_sqlite_get_table(CInt(dbh), sql, perr)
+        If tbl Is Nothing Then
             img.Dispose()
             Exit Sub
         End If
@@ -469,9 +467,9 @@ FINISHED:
 
         ' The first row of the table is skipped; the min/max query also reads its values from row
         ' 1.
-        For i = LBound(z, 1) + 1 To UBound(z, 1)
-            t = CDbl(z(i, 0))
-            v = CSng(z(i, 1))
+        For i = LBound(tbl, 1) + 1 To UBound(tbl, 1)
+            t = CDbl(tbl(i, 0))
+            v = CSng(tbl(i, 1))
             ' An icon marks only a change to a nonzero value, and lastval is passed back so the
             ' comparison continues into the next clip. The icon is centred on the event time and
             ' sits on the band's bottom edge.
@@ -506,25 +504,25 @@ FINISHED:
             GoTo SKIP_MIN_MAX
         End If
 
-        Dim z As String(,)
+        Dim range_tbl As String(,)
 
         sql = "select min(value), max(value) from sensor where name='speed_mph'"
         perr = New String(Chr(0), 4096)
-        z = ags_sqlite.ags_sqlite_get_table(CInt(dbh), sql, perr)
+        range_tbl = ags_sqlite.ags_sqlite_get_table(CInt(dbh), sql, perr)
 
-        If z Is Nothing Then
+        If range_tbl Is Nothing Then
             Exit Sub
         End If
 
-        If z(1, 0) = "" Then
+        If range_tbl(1, 0) = "" Then
             Exit Sub
         End If
-        If z(1, 1) = "" Then
+        If range_tbl(1, 1) = "" Then
             Exit Sub
         End If
 
-        min = CSng(z(1, 0))
-        max = CSng(z(1, 1))
+        min = CSng(range_tbl(1, 0))
+        max = CSng(range_tbl(1, 1))
 
         If min > 0 Then min = 0
         If max < 90 Then max = 90
@@ -534,16 +532,16 @@ FINISHED:
 
 SKIP_MIN_MAX:
 
-        Dim z2 As String(,)
+        Dim tbl As String(,)
 
         sql = "select time, value from sensor where name='speed_mph'order by time"
         perr = New String(Chr(0), 4096)
-        z2 = ags_sqlite.ags_sqlite_get_table(CInt(dbh), sql, perr)
-        If z2 Is Nothing Then
+        tbl = ags_sqlite.ags_sqlite_get_table(CInt(dbh), sql, perr)
+        If tbl Is Nothing Then
             Exit Sub
         End If
         ' count is the number of data rows. At least two are needed to draw a line.
-        Dim count As Long = UBound(z2, 1) - LBound(z2, 1)
+        Dim count As Long = UBound(tbl, 1) - LBound(tbl, 1)
         If count < 2 Then
             Exit Sub
         End If
@@ -557,9 +555,9 @@ SKIP_MIN_MAX:
         Dim pts(count) As Point
         Dim i_pts As Long = 0
 
-        For i = LBound(z2, 1) + 1 To UBound(z2, 1)
-            t = CDbl(z2(i, 0))
-            v = CSng(z2(i, 1))
+        For i = LBound(tbl, 1) + 1 To UBound(tbl, 1)
+            t = CDbl(tbl(i, 0))
+            v = CSng(tbl(i, 1))
             pts(i_pts).X = CInt(c.x0 + (t - c.t0) * (c.x1 - c.x0) / (c.t1 - c.t0))
             ' Speed min maps to y0 (the band bottom) and max to y1. Example: min 0, max 90, y0 50,
             ' y1 20: 45 mph gives y 35.

@@ -170,7 +170,6 @@ Partial Public Class main_form
 
 	Sub product_label()
 		Dim exe As String = System.Reflection.Assembly.GetExecutingAssembly.Location
-        Dim sl As Boolean = False
 
 		exe_path = Path.GetDirectoryName(exe)
 		Dim iniFile As String

@@ -293,8 +293,8 @@ Partial Class main_form
     Private Sub menu_mru_Click(ByVal sender As Object, ByVal e As EventArgs)
         ' Only MRUMenuItem entries may be wired to this handler, since sender is converted to that
         ' type.
-        Dim tsi As MRUMenuItem = sender
-        file_open(New String() {tsi.m_filepath})
+        Dim mru_item As MRUMenuItem = sender
+        file_open(New String() {mru_item.m_filepath})
     End Sub 'menu_mru_Click
 
     Private Sub menu_recent_Popup(ByVal sender As Object, ByVal e As EventArgs) Handles menu_recent.Popup
