@@ -7,11 +7,10 @@ Public Class Browser
     ''' the browser's own key handling.
     ''' </summary>
     Public Overrides Function PreProcessMessage(ByRef msg As System.Windows.Forms.Message) As Boolean
-        Dim WM_KEYDOWN As Integer = &H100
-        Dim WM_KEYUP As Integer
-        Dim WM_SYSKEYDOWN As Integer = &H104
-        WM_KEYUP = &H101
-        Dim WM_SYSKEYUP As Integer = &H105
+        Const WM_KEYDOWN As Integer = &H100
+        Const WM_KEYUP As Integer = &H101
+        Const WM_SYSKEYDOWN As Integer = &H104
+        Const WM_SYSKEYUP As Integer = &H105
         If msg.Msg = WM_KEYDOWN Or _
              msg.Msg = WM_KEYUP Or _
              msg.Msg = WM_SYSKEYDOWN Or _

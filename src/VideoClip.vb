@@ -288,8 +288,8 @@ Public Class VideoClip
 
         clipName = "*_"
         Dim tm_left, tm_right As struct_tm
-        gmtime_libc(t0 - 5, tm_left)
-        gmtime_libc(t0 + 5, tm_right)
+        gmtime_libc(t0 - CLIP_TIMESTAMP_RANGE, tm_left)
+        gmtime_libc(t0 + CLIP_TIMESTAMP_RANGE, tm_right)
 
         ' "*-*" also stands for the dash between date and time, which is written literally only
         ' once the day agrees.

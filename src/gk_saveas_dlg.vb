@@ -330,7 +330,7 @@ Private Function Camera2Ctrl(ByVal sKey As String) As Integer
 
     Dim ctrl_id As Integer = 0
     Select Case m_nNamingConvention
-        Case 1, 3
+        Case Camera.NamingConvention.NUMERIC_LONG, Camera.NamingConvention.NUMERIC
             Select Case sKey
                 Case "1"
                     ctrl_id = IDC_CAM1
@@ -365,7 +365,7 @@ Private Function Camera2Ctrl(ByVal sKey As String) As Integer
                 Case "16"
                     ctrl_id = IDC_CAM16
             End Select
-        Case 2, 4
+        Case Camera.NamingConvention.NUMERIC_SUFFIXED_LONG, Camera.NamingConvention.NUMERIC_SUFFIXED
             Select Case sKey
                 Case "00"
                     ctrl_id = IDC_CAM1

@@ -8,7 +8,6 @@ Partial Public Class gsxconfig
     ''' them. The function returns True whenever it reaches the end.
     ''' </summary>
     Public Function config_load_xml(ByVal load As Boolean, ByVal doc As Xml.XmlDocument, ByVal dom As Xml.XmlNode) As Boolean
-        Dim ret As Boolean = False
         xml_load_text(load, dom, "busid", ctl_busid)
         xml_load_text(load, dom, "pulses_per_mile", ctl_pulses_per_mile)
         ' The timezone list is filled here so it is already in place when the stored timezone
@@ -417,8 +416,7 @@ Partial Public Class gsxconfig
         End If
         xml_load_text(load, dom, "dhcp_refresh", ctl_dhcp_refresh)
 
-        ret = True
-        Return ret
+        Return True
     End Function
 
     Private Sub lst_timezones_Change()

@@ -539,12 +539,6 @@ Partial Public Class main_form
 
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             Dim files As String() = CType(e.Data.GetData(DataFormats.FileDrop), String())
-
-            Dim path As String
-            For Each path In files
-                Dim temp As String = path
-                temp = temp.Substring(temp.LastIndexOf("\") + 1)
-            Next
             file_open(files)
 
         End If
@@ -747,10 +741,10 @@ Partial Public Class main_form
         Dim camera As Camera = CType(sel_cameras(1), Camera)
         Dim file_name As String
         Select Case camera.GetNamingConvention()
-            Case 1, 3
+            Case Camera.NamingConvention.NUMERIC_LONG, Camera.NamingConvention.NUMERIC
                 ' Example: "2_bus12" becomes "bus12".
                 file_name = Regex.Replace(Path.GetFileNameWithoutExtension(file_path), "^[0-9]{1,2}_", "")
-            Case 2, 4
+            Case Camera.NamingConvention.NUMERIC_SUFFIXED_LONG, Camera.NamingConvention.NUMERIC_SUFFIXED
                 ' Example: "bus12-03" becomes "bus12".
                 file_name = Regex.Replace(Path.GetFileNameWithoutExtension(file_path), "-[0-9]{2}$", "")
             Case Else

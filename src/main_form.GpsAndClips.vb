@@ -497,34 +497,30 @@ Partial Public Class main_form
     End Function
 
     Public Function clip_by_xy(ByVal x As Long, ByVal y As Long) As VideoClip
-        Dim rc As VideoClip = Nothing
         For Each b As BusVideos In bus_clips
             For Each c As VideoClip In b.clips
                 ' y0 is the lower edge (larger y) and y1 the upper one. The first clip in
                 ' bus_clips order that contains the point wins.
                 If ((c.x0 <= x) And (x <= c.x1) And (c.y1 <= y) And (y <= c.y0)) Then
-                    rc = c
-                    Return rc
+                    Return c
                 End If
             Next
         Next
-        Return rc
+        Return Nothing
     End Function
 
     Public Function clip_by_index(ByVal index As Long) As VideoClip
-        Dim rc As VideoClip = Nothing
         Try
             For Each b As BusVideos In bus_clips
                 For Each c As VideoClip In b.clips
                     If (c.playlist_index = index) Then
-                        rc = c
-                        Return rc
+                        Return c
                     End If
                 Next
             Next
         Catch ex As Exception
         End Try
-        Return rc
+        Return Nothing
     End Function
 
     Public Sub graph_draw_selection(ByRef gr As Graphics)

@@ -246,7 +246,7 @@ Partial Public Class main_form
 
         ' graphics
         Dim gr As Graphics
-        Dim w As Integer = CInt(x1 + (UBound(time_intervals)) * 2)
+        Dim w As Integer = x1 + UBound(time_intervals) * 2
         Dim h As Integer = y0
 
         ' make it at least wide enough to show the whole graph
@@ -371,7 +371,7 @@ Partial Public Class main_form
 
                 If prog.Cancelled Then Exit Sub
                 ic += 1
-                prog.setprogress(CDbl(ic) / CDbl(nc), Nothing)
+                prog.setprogress(ic / nc, Nothing)
             Next
             y1 = bus.y0 + y_off
 
@@ -653,7 +653,7 @@ SKIP_MIN_MAX:
             Dim rk As RegistryKey
             ' A missing key makes rk Nothing, and the exception is caught, giving view 0. A
             ' missing value converts to 0 as well.
-            rk = CType(Registry.CurrentUser.OpenSubKey(sPath, True), RegistryKey)
+            rk = Registry.CurrentUser.OpenSubKey(sPath, True)
             nView = CInt(rk.GetValue("Last View"))
             rk.Close()
 
@@ -676,7 +676,7 @@ SKIP_MIN_MAX:
             Dim rk As RegistryKey
 
             ' OpenSubKey does not create the key. If it is absent, the setting is not saved.
-            rk = CType(Registry.CurrentUser.OpenSubKey(sPath, True), RegistryKey)
+            rk = Registry.CurrentUser.OpenSubKey(sPath, True)
             rk.SetValue("Last View", view)
             rk.Close()
 
@@ -703,7 +703,7 @@ SKIP_MIN_MAX:
         Try
 
             Dim rk As RegistryKey
-            rk = CType(Registry.CurrentUser.OpenSubKey(sPath, True), RegistryKey)
+            rk = Registry.CurrentUser.OpenSubKey(sPath, True)
             nView = CInt(rk.GetValue("GPS Map Display"))
             rk.Close()
 
@@ -725,7 +725,7 @@ SKIP_MIN_MAX:
 
             Dim rk As RegistryKey
 
-            rk = CType(Registry.CurrentUser.OpenSubKey(sPath, True), RegistryKey)
+            rk = Registry.CurrentUser.OpenSubKey(sPath, True)
             bShow = CBool(rk.GetValue("Display Vehicle Locator"))
             rk.Close()
 
@@ -745,7 +745,7 @@ SKIP_MIN_MAX:
 
             Dim rk As RegistryKey
 
-            rk = CType(Registry.CurrentUser.OpenSubKey(sPath, True), RegistryKey)
+            rk = Registry.CurrentUser.OpenSubKey(sPath, True)
             rk.SetValue("Display Vehicle Locator", m_bShowVehicleLocator)
             rk.Close()
 

@@ -217,83 +217,83 @@ Partial Public Class main_form
 		Dim sti As Integer = 0
 		' sensor-1to5 is tested before sensor-1to8. Flags matching neither get the default set.
 		If product_flag("sensor-1to5") Then
-			sensor_template(sti).name = "3"
+			sensor_template(sti).name = ZALRETO_SENSOR_ALARM
 			sensor_template(sti).label = "ALARM"
 			sensor_template(sti).icon = 3
 			sensor_template(sti).display_bar = -1
 			sti += 1
 
-			sensor_template(sti).name = "2"
+			sensor_template(sti).name = ZALRETO_SENSOR_WAKE
 			sensor_template(sti).label = "WAKE"
 			sensor_template(sti).icon = 21
 			sensor_template(sti).display_bar = -1
 			sti += 1
 
-			sensor_template(sti).name = "4"
+			sensor_template(sti).name = ZALRETO_SENSOR_TIMER
 			sensor_template(sti).label = "TIMER"
 			sensor_template(sti).icon = 18
 			sensor_template(sti).display_bar = -1
 			sti += 1
 
-			sensor_template(sti).name = "5"
+			sensor_template(sti).name = ZALRETO_SENSOR_EXPIRED
 			sensor_template(sti).label = "XPRD"
 			sensor_template(sti).icon = 20
 			sensor_template(sti).display_bar = -1
 			sti += 1
 
-			sensor_template(sti).name = "6"
+			sensor_template(sti).name = ZALRETO_SENSOR_ENABLED
 			sensor_template(sti).label = "ENBLD"
 			sensor_template(sti).icon = 19
 			sensor_template(sti).display_bar = -1
 		ElseIf product_flag("sensor-1to8") Then
-			sensor_template(sti).name = "2"
+			sensor_template(sti).name = ZALRETO_SENSOR_AL1
 			sensor_template(sti).label = "AL1"
 			sensor_template(sti).icon = 9
 			sensor_template(sti).display_bar = -1
 			sti += 1
 
-			sensor_template(sti).name = "3"
+			sensor_template(sti).name = ZALRETO_SENSOR_AL2
 			sensor_template(sti).label = "AL2"
 			sensor_template(sti).icon = 10
 			sensor_template(sti).display_bar = -1
 			sti += 1
 
-			sensor_template(sti).name = "4"
+			sensor_template(sti).name = ZALRETO_SENSOR_AL3
 			sensor_template(sti).label = "AL3"
 			sensor_template(sti).icon = 11
 			sensor_template(sti).display_bar = -1
 			sti += 1
 
-			sensor_template(sti).name = "5"
+			sensor_template(sti).name = ZALRETO_SENSOR_AL4
 			sensor_template(sti).label = "AL4"
 			sensor_template(sti).icon = 12
 			sensor_template(sti).display_bar = -1
 			sti += 1
 
-			sensor_template(sti).name = "6"
+			sensor_template(sti).name = ZALRETO_SENSOR_AL5
 			sensor_template(sti).label = "AL5"
 			sensor_template(sti).icon = 13
 			sensor_template(sti).display_bar = -1
 			sti += 1
 
-			sensor_template(sti).name = "7"
+			sensor_template(sti).name = ZALRETO_SENSOR_AL6
 			sensor_template(sti).label = "AL6"
 			sensor_template(sti).icon = 14
 			sensor_template(sti).display_bar = -1
 			sti += 1
 
-			sensor_template(sti).name = "8"
+			sensor_template(sti).name = ZALRETO_SENSOR_AL7
 			sensor_template(sti).label = "AL7"
 			sensor_template(sti).icon = 15
 			sensor_template(sti).display_bar = -1
 			sti += 1
 
-			sensor_template(sti).name = "9"
+			sensor_template(sti).name = ZALRETO_SENSOR_AL8
 			sensor_template(sti).label = "AL8"
 			sensor_template(sti).icon = 16
 			sensor_template(sti).display_bar = -1
 		Else
-			sensor_template(sti).name = "3"
+			sensor_template(sti).name = ZALRETO_SENSOR_ALARM
 			sensor_template(sti).label = "ALM"
             ' -1 is True in VB. Default-set entries other than ALM keep the structure default for
             ' display_bar, and AddMarkers skips those.
@@ -301,37 +301,37 @@ Partial Public Class main_form
 			sensor_template(sti).icon = 3
 			sti += 1
 
-			sensor_template(sti).name = "5"
+			sensor_template(sti).name = ZALRETO_SENSOR_STOP
 			sensor_template(sti).label = "STP"
 			sensor_template(sti).icon = 1
 			sti += 1
 
-			sensor_template(sti).name = "7"
+			sensor_template(sti).name = ZALRETO_SENSOR_WARN
 			sensor_template(sti).label = "WRN"
 			sensor_template(sti).icon = 4
 			sti += 1
 
-			sensor_template(sti).name = "6"
+			sensor_template(sti).name = ZALRETO_SENSOR_BRAKE
 			sensor_template(sti).label = "BRK"
 			sensor_template(sti).icon = 2
 			sti += 1
 
-			sensor_template(sti).name = "8"
+			sensor_template(sti).name = ZALRETO_SENSOR_1EX
 			sensor_template(sti).label = "1EX"
 			sensor_template(sti).icon = 5
 			sti += 1
 
-			sensor_template(sti).name = "9"
+			sensor_template(sti).name = ZALRETO_SENSOR_2EX
 			sensor_template(sti).label = "2EX"
 			sensor_template(sti).icon = 6
 			sti += 1
 
-			sensor_template(sti).name = "2"
+			sensor_template(sti).name = ZALRETO_SENSOR_3EX
 			sensor_template(sti).label = "3EX"
 			sensor_template(sti).icon = 7
 			sti += 1
 
-			sensor_template(sti).name = "4"
+			sensor_template(sti).name = ZALRETO_SENSOR_IGNITION
 			sensor_template(sti).label = "IGN"
 			sensor_template(sti).icon = 8
 		End If

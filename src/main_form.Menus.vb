@@ -667,7 +667,7 @@ Partial Class main_form
                     basebus = New BusVideos
                     ' bus_clips is keyed by bus id, which lets collection_exists find the group
                     ' for later clips of the same bus.
-                    bus_clips.Add(basebus, CType(basec.busid, String), vbNullString)
+                    bus_clips.Add(basebus, basec.busid, vbNullString)
                 End If
                 basebus.busid = basec.busid
                 ' Add to clips for given busid
